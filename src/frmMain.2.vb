@@ -1,0 +1,513 @@
+Imports System.IO
+Imports System.Data.Odbc
+Imports System.Data.SqlClient
+Imports BeldaVia.ZENRATORImaging
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    ''' <summary>
+    ''' Clears the historical index, titles and military discharge table and field names to empty
+    ''' strings.
+    ''' </summary>
+    Public Sub setODBCOtherVariables()
+        militaryDischargeTable = ""
+        titlesTable = ""
+        historicalIndexTable = ""
+        sHIListingNameFromField = ""
+        sHIListingNameToField = ""
+        sHIImagePathField = ""
+        sHIFileNameField = ""
+        sHIPageNumberField = ""
+        sHIParentField = ""
+    End Sub
+
+    Private Sub txtDestDatabase_Leave(sender As Object, e As System.EventArgs)
+        Try
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub btnImageBrowse_Click(sender As System.Object, e As System.EventArgs)
+        If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
+            txtSrcImages.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    Private Sub RadioButton1_CheckedChanged(sender As System.Object, e As System.EventArgs)
+
+    End Sub
+
+    ''' <summary>
+    ''' Every report opens its own connection to the destination server and database typed on the
+    ''' form, using Windows authentication. Example: "SQL01" and "Records" give "Data
+    ''' Source=SQL01;Initial Catalog=Records;Integrated Security=SSPI;".
+    ''' </summary>
+    Sub CreateDocCountReport()
+        Dim sqlCon As New SqlClient.SqlConnection
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sqlComm As New SqlClient.SqlCommand
+        Dim logFile As String = txtLogFolder.Text
+
+        sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        ' Open runs before the wait cursor is set, so a connection failure leaves the cursor
+        ' unchanged.
+        sqlCon.Open()
+
+        Me.Cursor = Cursors.WaitCursor
+
+        GlobalMethods.DoDocCountsReport(sqlCon, logFile)
+
+        Me.Cursor = Cursors.Default
+
+
+        sqlCon.Close()
+        sqlCon.Dispose()
+    End Sub
+
+    Sub CreateMarriageLicenseReport()
+        Dim sqlCon As New SqlClient.SqlConnection
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sqlComm As New SqlClient.SqlCommand
+        Dim logFile As String = txtLogFolder.Text
+
+        sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        sqlCon.Open()
+
+        Me.Cursor = Cursors.WaitCursor
+
+        GlobalMethods.DoMarriageLicenseBalanceReport(sqlCon, logFile)
+
+        Me.Cursor = Cursors.Default
+
+        sqlCon.Close()
+        sqlCon.Dispose()
+    End Sub
+
+    Sub CreateTitlesReport()
+        Dim sqlCon As New SqlClient.SqlConnection
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sqlComm As New SqlClient.SqlCommand
+        Dim logFile As String = txtLogFolder.Text
+
+        sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        sqlCon.Open()
+
+        Me.Cursor = Cursors.WaitCursor
+
+        GlobalMethods.DoTitlesBalancingReport(sqlCon, logFile)
+
+        Me.Cursor = Cursors.Default
+
+        sqlCon.Close()
+        sqlCon.Dispose()
+    End Sub
+
+    Sub CreateConversionReport()
+        Dim sqlCon As New SqlClient.SqlConnection
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sqlComm As New SqlClient.SqlCommand
+        Dim logFile As String = txtLogFolder.Text
+
+        sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        sqlCon.Open()
+
+        Me.Cursor = Cursors.WaitCursor
+
+
+        Dim S As New Status(0)
+        GlobalMethods.DoConversionReport(sqlCon, logFile, S)
+
+        Me.Cursor = Cursors.Default
+
+
+        sqlCon.Close()
+        sqlCon.Dispose()
+    End Sub
+
+    Sub FindDocsWithoutImages()
+        Dim sqlCon As New SqlClient.SqlConnection
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sqlComm As New SqlClient.SqlCommand
+
+        sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        sqlCon.Open()
+
+        ' Points ConversionStorage.DataController at the same server and database, so lookups
+        ' through that controller during the search hit the database being checked.
+        ConversionStorage.DataController.CreateConnectionString(destServer, destDB)
+
+        Me.Cursor = Cursors.WaitCursor
+        Dim S As New Status(0)
+
+        GlobalMethods.FindDocumentsWithoutImages(sqlCon, S)
+
+        Me.Cursor = Cursors.Default
+
+        sqlCon.Close()
+        sqlCon.Dispose()
+
+    End Sub
+
+    Private Sub btnTest_Click(sender As System.Object, e As System.EventArgs)
+
+    End Sub
+
+    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        Me.Close()
+    End Sub
+
+    Private Sub SaveServerSettingsToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        SaveSettings()
+    End Sub
+
+    Private Sub CheckSourceToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CheckConnection(txtSrcServer.Text, txtSrcData.Text)
+    End Sub
+
+
+    Private Sub CheckDestinationToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CheckConnection(txtDestSql.Text, txtDestDatabase.Text)
+    End Sub
+
+    Private Sub ReportsToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CreateConversionReport()
+    End Sub
+
+    Private Sub radSrc_CheckedChanged(sender As Object, e As System.EventArgs)
+
+    End Sub
+
+    Private Sub ViewConversionLogToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        ' This entry gives the log form only the server and database names. The other view-log
+        ' entry also hands it GlobalMethods.SharedConnection.
+        Using L As New Conversions.frmLog With {.ServerName = txtDestSql.Text, .DatabaseName = txtDestDatabase.Text}
+            L.ShowDialog()
+        End Using
+    End Sub
+
+
+    ''' <summary>
+    ''' Normalizes whatever date text was typed once focus leaves the box.
+    ''' </summary>
+    Private Sub txtDate_Leave(sender As Object, e As System.EventArgs)
+        txtDate.Text = GlobalMethods.AutoFormatDate(txtDate.Text)
+    End Sub
+
+    Private Sub txtDate_TextChanged(sender As Object, e As System.EventArgs)
+
+    End Sub
+
+    Private Sub ViewConversionLogToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+        Dim l As New Conversions.frmLog
+        l.ServerName = txtDestSql.Text
+        l.DatabaseName = txtDestDatabase.Text
+        l.con = GlobalMethods.SharedConnection
+        l.ShowDialog()
+    End Sub
+
+    Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+        CheckConnection(txtSrcServer.Text, txtSrcData.Text)
+    End Sub
+
+    Private Sub CheckDestinationToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+        CheckConnection(txtDestSql.Text, txtDestDatabase.Text)
+    End Sub
+
+    ''' <summary>
+    ''' Serves both the source and destination checks despite the parameter names. Any exception
+    ''' from Open is reported as "not found", and its details are not shown.
+    ''' </summary>
+    Private Sub CheckConnection(destServer As String, destDB As String)
+
+        Dim bErr As Boolean
+        Dim con As New SqlConnection
+        con.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+
+        Try
+            con.Open()
+            con.Close()
+        Catch ex As Exception
+            bErr = True
+        End Try
+
+        If bErr Then
+            MessageBox.Show(String.Format("Could not connect to database {0}\{1}", destServer, destDB), "Database or server not found", _
+                            MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Else
+            MessageBox.Show("Successfully connected to database", "Connection successful", _
+                            MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+
+    End Sub
+
+    Private Sub SaveServerSettingsToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+        SaveSettings()
+    End Sub
+
+    Private Sub BalancingReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CreateConversionReport()
+    End Sub
+
+    Private Sub ExitToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+        Me.Close()
+    End Sub
+
+    Private Sub btnFile_Click(sender As System.Object, e As System.EventArgs)
+        If dlgFile.ShowDialog = Windows.Forms.DialogResult.OK Then
+            ' SafeFileName holds only the file name, without its folder.
+            txtDataFile.Text = dlgFile.SafeFileName
+        End If
+    End Sub
+
+    Private Sub btnLog_Click_1(sender As System.Object, e As System.EventArgs)
+        If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
+            txtLogFolder.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    Private Sub btnDestImage_Click(sender As System.Object, e As System.EventArgs)
+        If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
+            txtDestImages.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Each list is read from the destination database, so all three are skipped while no database
+    ''' name is entered.
+    ''' </summary>
+    Private Sub ButtonRefreshConnection_Click(sender As System.Object, e As System.EventArgs)
+        If txtDestDatabase.Text <> "" Then
+            LoadDepartments()
+        End If
+        If txtDestDatabase.Text <> "" Then
+            LoadInstruments()
+        End If
+        If txtDestDatabase.Text <> "" Then
+            LoadImageDepartmentList()
+        End If
+    End Sub
+
+    Private Sub DocCountReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CreateDocCountReport()
+    End Sub
+
+    Private Sub MarriageLicenseReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CreateMarriageLicenseReport()
+    End Sub
+
+    Private Sub TitlesReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+        CreateTitlesReport()
+    End Sub
+
+    Private Sub miDocsWithoutImages_Click(sender As Object, e As System.EventArgs)
+        FindDocsWithoutImages()
+    End Sub
+
+    Private Sub TabPage2_Click(sender As System.Object, e As System.EventArgs)
+
+    End Sub
+
+    Private Sub Label8_Click(sender As System.Object, e As System.EventArgs)
+
+    End Sub
+
+
+    ''' <summary>
+    ''' Clears the converted data from the destination database. The whole script is sent as one
+    ''' batch inside one transaction, so a failure rolls everything back, including the TRUNCATE
+    ''' statements.
+    ''' </summary>
+    Private Sub ToolStripMenuItemDoTruncate_Click(sender As Object, e As System.EventArgs)
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sConnection As String = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        Dim bAborted As Boolean
+        Dim sqlCon As New SqlConnection
+        sqlCon.ConnectionString = sConnection
+        sqlCon.Open()
+
+        Dim sqlComm As SqlCommand = sqlCon.CreateCommand
+        Dim sqlTran As SqlTransaction = sqlCon.BeginTransaction
+
+        sqlComm.Connection = sqlCon
+        sqlComm.Transaction = sqlTran
+
+        Try
+            ' TRUNCATE is refused on a table that a foreign key references. That is why
+            ' FK_PrintQueueItems_Documents is dropped before Documents is truncated. It is
+            ' re-added WITH CHECK only after PrintQueueItems is empty, so validating the existing
+            ' rows cannot fail. The DELETE plus RESEED 0 pairs empty a table and restart its
+            ' identity at 1. Keep this list in step with the script written by
+            ' ToolStripMenuItemViewTruncateCommand_Click.
+            sqlComm.CommandText = "TRUNCATE TABLE [AssessorNumbers] " & _
+"TRUNCATE TABLE [AutoIndexEntryLocations] " & _
+"TRUNCATE TABLE [AutoIndexFieldEntries] " & _
+"TRUNCATE TABLE [AutoIndexPrompts] " & _
+"TRUNCATE TABLE [BirthAndDeath] " & _
+"TRUNCATE TABLE [BusinessRegistrationOwners] " & _
+"TRUNCATE TABLE [BusinessRegistrations] " & _
+"TRUNCATE TABLE [Checkouts] " & _
+"TRUNCATE TABLE [Collateral] " & _
+"TRUNCATE TABLE [ConcealedPistolLicenses] " & _
+"TRUNCATE TABLE [CustomFieldValues] " & _
+"TRUNCATE TABLE [DocClasses] " & _
+"TRUNCATE TABLE [DocInstruments] " & _
+"TRUNCATE TABLE [DocumentCheckout] " & _
+"TRUNCATE TABLE [ePackageDocuments] " & _
+"TRUNCATE TABLE [ePackageDocumentTaxes] " & _
+"TRUNCATE TABLE [eRecording] " & _
+"TRUNCATE TABLE [EventLog] " & _
+"TRUNCATE TABLE [EventLogReceiptDetails] " & _
+"TRUNCATE TABLE [Images] " & _
+"TRUNCATE TABLE [Legals] " & _
+"TRUNCATE TABLE [MarriageWitnesses] " & _
+"TRUNCATE TABLE [MarriagePartyRaces] " & _
+"TRUNCATE TABLE [MarriagePartyParents] " & _
+"TRUNCATE TABLE [MarriageLicenses] " & _
+"TRUNCATE TABLE [Parties] " & _
+"TRUNCATE TABLE [PartyAddresses] " & _
+"TRUNCATE TABLE [PT55] " & _
+"TRUNCATE TABLE [ReceiptItems] " & _
+"TRUNCATE TABLE [ReceiptItemReturnTos] " & _
+"TRUNCATE TABLE [ReceiptInputs] " & _
+"TRUNCATE TABLE [RecordSyncQueue] " & _
+"TRUNCATE TABLE [RelatedDocs] " & _
+"TRUNCATE TABLE [TitlesEventLog] " & _
+"TRUNCATE TABLE [Titles] " & _
+"TRUNCATE TABLE [TitleLiens] " & _
+"TRUNCATE TABLE [TorrensCertificates] " & _
+"TRUNCATE TABLE [TorrensMemorials] " & _
+"TRUNCATE TABLE [TorrensTransfers] " & _
+"TRUNCATE TABLE [Transactions] " & _
+"TRUNCATE TABLE [UserPrints] " & _
+"DELETE FROM [MarriageParties] " & _
+"DBCC CHECKIDENT('MarriageParties', RESEED, 0) " & _
+"ALTER TABLE [PrintQueueItems] DROP CONSTRAINT FK_PrintQueueItems_Documents " & _
+"TRUNCATE TABLE [PrintQueueItems] " & _
+"TRUNCATE TABLE [Documents] " & _
+"ALTER TABLE [dbo].[PrintQueueItems] WITH CHECK ADD CONSTRAINT [FK_PrintQueueItems_Documents] FOREIGN KEY([DocumentID]) " & _
+"REFERENCES [dbo].[Documents] ([DocID]) " & _
+"ALTER TABLE [dbo].[PrintQueueItems] CHECK CONSTRAINT [FK_PrintQueueItems_Documents] " & _
+"DELETE FROM [PrintQueue] " & _
+"DBCC CHECKIDENT('PrintQueue', RESEED, 0) " & _
+"DELETE FROM [Receipts] " & _
+"DBCC CHECKIDENT('Receipts', RESEED, 0) " & _
+"TRUNCATE TABLE [Conversionlog] " & _
+"TRUNCATE TABLE [Conversionkey] " & _
+"TRUNCATE TABLE [ConvReviewMissingDocsDB]"
+
+            ' An error in any statement surfaces here as an exception, and the catch below rolls
+            ' back the whole transaction.
+            sqlComm.ExecuteNonQuery()
+            sqlTran.Commit()
+            sqlCon.Close()
+        Catch ex As Exception
+            bAborted = True
+            MessageBox.Show(String.Format("Exception occured while truncating documents: {0}", ex.ToString), _
+                            "Truncation failed", _
+                            MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Try
+                sqlTran.Rollback()
+            Catch ex2 As Exception
+                MessageBox.Show(String.Format("Exception occured while rolling back transaction: {0}", ex.ToString), _
+                            "Rollback failed", _
+                            MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End Try
+        End Try
+
+        ' The success message appears only when neither the batch nor the commit threw.
+        If Not bAborted Then
+            MessageBox.Show("Documents have been truncated", "Truncation successful", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes the same clearing script, one statement per line, to TruncationSQL.txt in the log
+    ''' folder for review. The script is not run.
+    ''' </summary>
+    Private Sub ToolStripMenuItemViewTruncateCommand_Click(sender As Object, e As System.EventArgs)
+        ' A blank, whitespace-only or missing folder is rejected before any file is created.
+        If String.IsNullOrWhiteSpace(txtLogFolder.Text) OrElse Directory.Exists(txtLogFolder.Text) = False Then
+            MessageBox.Show(Me, "Please select a log folder destination server.", "No log folder selected", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Else
+            Dim sFileName As String = String.Format("{0}\TruncationSQL.txt", txtLogFolder.Text)
+            ' FileMode.Create overwrites a TruncationSQL.txt left by an earlier run.
+            Dim fs As New FileStream(sFileName, FileMode.Create)
+            Dim sw As New StreamWriter(fs)
+            Dim sTruncate As String = "TRUNCATE TABLE [AssessorNumbers] " & Environment.NewLine & _
+"TRUNCATE TABLE [AutoIndexEntryLocations] " & Environment.NewLine & _
+"TRUNCATE TABLE [AutoIndexFieldEntries] " & Environment.NewLine & _
+"TRUNCATE TABLE [AutoIndexPrompts] " & Environment.NewLine & _
+"TRUNCATE TABLE [BirthAndDeath] " & Environment.NewLine & _
+"TRUNCATE TABLE [BusinessRegistrationOwners] " & Environment.NewLine & _
+"TRUNCATE TABLE [BusinessRegistrations] " & Environment.NewLine & _
+"TRUNCATE TABLE [Checkouts] " & Environment.NewLine & _
+"TRUNCATE TABLE [Collateral] " & Environment.NewLine & _
+"TRUNCATE TABLE [ConcealedPistolLicenses] " & Environment.NewLine & _
+"TRUNCATE TABLE [CustomFieldValues] " & Environment.NewLine & _
+"TRUNCATE TABLE [DocClasses] " & Environment.NewLine & _
+"TRUNCATE TABLE [DocInstruments] " & Environment.NewLine & _
+"TRUNCATE TABLE [DocumentCheckout] " & Environment.NewLine & _
+"TRUNCATE TABLE [ePackageDocuments] " & Environment.NewLine & _
+"TRUNCATE TABLE [ePackageDocumentTaxes] " & Environment.NewLine & _
+"TRUNCATE TABLE [eRecording] " & Environment.NewLine & _
+"TRUNCATE TABLE [EventLog] " & Environment.NewLine & _
+"TRUNCATE TABLE [EventLogReceiptDetails] " & Environment.NewLine & _
+"TRUNCATE TABLE [Images] " & Environment.NewLine & _
+"TRUNCATE TABLE [Legals] " & Environment.NewLine & _
+"TRUNCATE TABLE [MarriageWitnesses] " & Environment.NewLine & _
+"TRUNCATE TABLE [MarriagePartyRaces] " & Environment.NewLine & _
+"TRUNCATE TABLE [MarriagePartyParents] " & Environment.NewLine & _
+"TRUNCATE TABLE [MarriageLicenses] " & Environment.NewLine & _
+"TRUNCATE TABLE [Parties] " & Environment.NewLine & _
+"TRUNCATE TABLE [PartyAddresses] " & Environment.NewLine & _
+"TRUNCATE TABLE [PT55] " & Environment.NewLine & _
+"TRUNCATE TABLE [ReceiptItems] " & Environment.NewLine & _
+"TRUNCATE TABLE [ReceiptItemReturnTos] " & Environment.NewLine & _
+"TRUNCATE TABLE [ReceiptInputs] " & Environment.NewLine & _
+"TRUNCATE TABLE [RecordSyncQueue] " & Environment.NewLine & _
+"TRUNCATE TABLE [RelatedDocs] " & Environment.NewLine & _
+"TRUNCATE TABLE [TitlesEventLog] " & Environment.NewLine & _
+"TRUNCATE TABLE [Titles] " & Environment.NewLine & _
+"TRUNCATE TABLE [TitleLiens] " & Environment.NewLine & _
+"TRUNCATE TABLE [TorrensCertificates] " & Environment.NewLine & _
+"TRUNCATE TABLE [TorrensMemorials] " & Environment.NewLine & _
+"TRUNCATE TABLE [TorrensTransfers] " & Environment.NewLine & _
+"TRUNCATE TABLE [Transactions] " & Environment.NewLine & _
+"TRUNCATE TABLE [UserPrints] " & Environment.NewLine & _
+"DELETE FROM [MarriageParties] " & Environment.NewLine & _
+"DBCC CHECKIDENT('MarriageParties', RESEED, 0) " & Environment.NewLine & _
+"ALTER TABLE [PrintQueueItems] DROP CONSTRAINT FK_PrintQueueItems_Documents " & Environment.NewLine & _
+"TRUNCATE TABLE [PrintQueueItems] " & Environment.NewLine & _
+"TRUNCATE TABLE [Documents] " & Environment.NewLine & _
+"ALTER TABLE [dbo].[PrintQueueItems] WITH CHECK ADD CONSTRAINT [FK_PrintQueueItems_Documents] FOREIGN KEY([DocumentID]) " & _
+"REFERENCES [dbo].[Documents] ([DocID]) " & Environment.NewLine & _
+"ALTER TABLE [dbo].[PrintQueueItems] CHECK CONSTRAINT [FK_PrintQueueItems_Documents] " & Environment.NewLine & _
+"DELETE FROM [PrintQueue] " & Environment.NewLine & _
+"DBCC CHECKIDENT('PrintQueue', RESEED, 0) " & Environment.NewLine & _
+"DELETE FROM [Receipts] " & Environment.NewLine & _
+"DBCC CHECKIDENT('Receipts', RESEED, 0) " & Environment.NewLine & _
+"TRUNCATE TABLE [ConversionLog] " & Environment.NewLine & _
+"TRUNCATE TABLE [ConversionKey] " & Environment.NewLine & _
+"TRUNCATE TABLE [ConvReviewMissingDocsDB]"
+
+            If (fs.CanWrite) Then
+                sw.WriteLine(sTruncate)
+            End If
+
+            sw.Flush()
+            sw.Close()
+            ' Starting a .txt path opens it in the program Windows associates with that extension.
+            System.Diagnostics.Process.Start(sFileName)
+        End If
+    End Sub
+End Class
