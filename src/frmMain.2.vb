@@ -22,7 +22,7 @@ Partial Public Class frmMain
         sHIParentField = ""
     End Sub
 
-    Private Sub txtDestDatabase_Leave(sender As Object, e As System.EventArgs)
+    Private Sub txtDestDatabase_Leave(sender As Object, e As System.EventArgs) Handles txtDestDatabase.Leave
         Try
 
         Catch ex As Exception
@@ -30,7 +30,7 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub btnImageBrowse_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnImageBrowse_Click(sender As System.Object, e As System.EventArgs) Handles btnImageBrowse.Click
         If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtSrcImages.Text = dlgFolder.SelectedPath
         End If
@@ -160,24 +160,24 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ExitToolStripMenuItem.Click
         Me.Close()
     End Sub
 
-    Private Sub SaveServerSettingsToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub SaveServerSettingsToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles SaveServerSettingsToolStripMenuItem.Click
         SaveSettings()
     End Sub
 
-    Private Sub CheckSourceToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub CheckSourceToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles CheckSourceToolStripMenuItem.Click
         CheckConnection(txtSrcServer.Text, txtSrcData.Text)
     End Sub
 
 
-    Private Sub CheckDestinationToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub CheckDestinationToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles CheckDestinationToolStripMenuItem.Click
         CheckConnection(txtDestSql.Text, txtDestDatabase.Text)
     End Sub
 
-    Private Sub ReportsToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub ReportsToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ReportsToolStripMenuItem.Click
         CreateConversionReport()
     End Sub
 
@@ -185,7 +185,7 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub ViewConversionLogToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub ViewConversionLogToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem.Click
         ' This entry gives the log form only the server and database names. The other view-log
         ' entry also hands it GlobalMethods.SharedConnection.
         Using L As New Conversions.frmLog With {.ServerName = txtDestSql.Text, .DatabaseName = txtDestDatabase.Text}
@@ -197,15 +197,15 @@ Partial Public Class frmMain
     ''' <summary>
     ''' Normalizes whatever date text was typed once focus leaves the box.
     ''' </summary>
-    Private Sub txtDate_Leave(sender As Object, e As System.EventArgs)
+    Private Sub txtDate_Leave(sender As Object, e As System.EventArgs) Handles txtDate.Leave
         txtDate.Text = GlobalMethods.AutoFormatDate(txtDate.Text)
     End Sub
 
-    Private Sub txtDate_TextChanged(sender As Object, e As System.EventArgs)
+    Private Sub txtDate_TextChanged(sender As Object, e As System.EventArgs) Handles txtDate.TextChanged
 
     End Sub
 
-    Private Sub ViewConversionLogToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+    Private Sub ViewConversionLogToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem1.Click
         Dim l As New Conversions.frmLog
         l.ServerName = txtDestSql.Text
         l.DatabaseName = txtDestDatabase.Text
@@ -213,11 +213,11 @@ Partial Public Class frmMain
         l.ShowDialog()
     End Sub
 
-    Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+    Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles CheckSourceToolStripMenuItem1.Click
         CheckConnection(txtSrcServer.Text, txtSrcData.Text)
     End Sub
 
-    Private Sub CheckDestinationToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+    Private Sub CheckDestinationToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles CheckDestinationToolStripMenuItem1.Click
         CheckConnection(txtDestSql.Text, txtDestDatabase.Text)
     End Sub
 
@@ -248,32 +248,32 @@ Partial Public Class frmMain
 
     End Sub
 
-    Private Sub SaveServerSettingsToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+    Private Sub SaveServerSettingsToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles SaveServerSettingsToolStripMenuItem1.Click
         SaveSettings()
     End Sub
 
-    Private Sub BalancingReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub BalancingReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles BalancingReportToolStripMenuItem.Click
         CreateConversionReport()
     End Sub
 
-    Private Sub ExitToolStripMenuItem1_Click(sender As Object, e As System.EventArgs)
+    Private Sub ExitToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles ExitToolStripMenuItem1.Click
         Me.Close()
     End Sub
 
-    Private Sub btnFile_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnFile_Click(sender As System.Object, e As System.EventArgs) Handles btnFile.Click
         If dlgFile.ShowDialog = Windows.Forms.DialogResult.OK Then
             ' SafeFileName holds only the file name, without its folder.
             txtDataFile.Text = dlgFile.SafeFileName
         End If
     End Sub
 
-    Private Sub btnLog_Click_1(sender As System.Object, e As System.EventArgs)
+    Private Sub btnLog_Click_1(sender As System.Object, e As System.EventArgs) Handles btnLog.Click
         If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtLogFolder.Text = dlgFolder.SelectedPath
         End If
     End Sub
 
-    Private Sub btnDestImage_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnDestImage_Click(sender As System.Object, e As System.EventArgs) Handles btnDestImage.Click
         If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtDestImages.Text = dlgFolder.SelectedPath
         End If
@@ -283,7 +283,7 @@ Partial Public Class frmMain
     ''' Each list is read from the destination database, so all three are skipped while no database
     ''' name is entered.
     ''' </summary>
-    Private Sub ButtonRefreshConnection_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub ButtonRefreshConnection_Click(sender As System.Object, e As System.EventArgs) Handles ButtonRefreshConnection.Click
         If txtDestDatabase.Text <> "" Then
             LoadDepartments()
         End If
@@ -295,27 +295,27 @@ Partial Public Class frmMain
         End If
     End Sub
 
-    Private Sub DocCountReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub DocCountReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles DocCountReportToolStripMenuItem.Click
         CreateDocCountReport()
     End Sub
 
-    Private Sub MarriageLicenseReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub MarriageLicenseReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles MarriageLicenseReportToolStripMenuItem.Click
         CreateMarriageLicenseReport()
     End Sub
 
-    Private Sub TitlesReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs)
+    Private Sub TitlesReportToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles TitlesReportToolStripMenuItem.Click
         CreateTitlesReport()
     End Sub
 
-    Private Sub miDocsWithoutImages_Click(sender As Object, e As System.EventArgs)
+    Private Sub miDocsWithoutImages_Click(sender As Object, e As System.EventArgs) Handles miDocsWithoutImages.Click
         FindDocsWithoutImages()
     End Sub
 
-    Private Sub TabPage2_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub TabPage2_Click(sender As System.Object, e As System.EventArgs) Handles TabPage2.Click
 
     End Sub
 
-    Private Sub Label8_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub Label8_Click(sender As System.Object, e As System.EventArgs) Handles Label8.Click
 
     End Sub
 
@@ -325,7 +325,7 @@ Partial Public Class frmMain
     ''' batch inside one transaction, so a failure rolls everything back, including the TRUNCATE
     ''' statements.
     ''' </summary>
-    Private Sub ToolStripMenuItemDoTruncate_Click(sender As Object, e As System.EventArgs)
+    Private Sub ToolStripMenuItemDoTruncate_Click(sender As Object, e As System.EventArgs) Handles ToolStripMenuItemDoTruncate.Click
         Dim destServer As String = txtDestSql.Text
         Dim destDB As String = txtDestDatabase.Text
         Dim sConnection As String = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
@@ -434,7 +434,7 @@ Partial Public Class frmMain
     ''' Writes the same clearing script, one statement per line, to TruncationSQL.txt in the log
     ''' folder for review. The script is not run.
     ''' </summary>
-    Private Sub ToolStripMenuItemViewTruncateCommand_Click(sender As Object, e As System.EventArgs)
+    Private Sub ToolStripMenuItemViewTruncateCommand_Click(sender As Object, e As System.EventArgs) Handles ToolStripMenuItemViewTruncateCommand.Click
         ' A blank, whitespace-only or missing folder is rejected before any file is created.
         If String.IsNullOrWhiteSpace(txtLogFolder.Text) OrElse Directory.Exists(txtLogFolder.Text) = False Then
             MessageBox.Show(Me, "Please select a log folder destination server.", "No log folder selected", MessageBoxButtons.OK, MessageBoxIcon.Warning)
@@ -508,6 +508,166 @@ Partial Public Class frmMain
             sw.Close()
             ' Starting a .txt path opens it in the program Windows associates with that extension.
             System.Diagnostics.Process.Start(sFileName)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Restores the saved server, database and folder boxes, presets the source provider and the
+    ''' data mode, and shows the program version.
+    ''' </summary>
+    Private Sub frmMain_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
+        txtSrcServer.Text = My.Settings.SrcServer
+        txtSrcData.Text = My.Settings.SrcData
+        txtSrcFiles.Text = My.Settings.SrcFiles
+        txtSrcImages.Text = My.Settings.SrcImages
+        txtSrcImageServer.Text = My.Settings.SrcImageServer
+        txtImageSource.Text = My.Settings.ImageSource
+        txtDestSql.Text = My.Settings.DestSql
+        txtDestDatabase.Text = My.Settings.DestDatabase
+        txtDestImages.Text = My.Settings.DestImages
+        txtSharedServer.Text = My.Settings.SharedServer
+        txtLogFolder.Text = My.Settings.LogFolder
+        radTxt.Checked = USE_SOURCE_TEXT_FILE
+        radDb.Checked = USE_SOURCE_DATABASE
+        radAddDocs.Checked = True
+        lblVersion.Text = "Version " & My.Application.Info.Version.ToString
+    End Sub
+
+    ''' <summary>
+    ''' Stores the server, database and folder boxes in the user settings, so the next start shows them.
+    ''' </summary>
+    Public Sub SaveSettings()
+        My.Settings.SrcServer = txtSrcServer.Text
+        My.Settings.SrcData = txtSrcData.Text
+        My.Settings.SrcFiles = txtSrcFiles.Text
+        My.Settings.SrcImages = txtSrcImages.Text
+        My.Settings.SrcImageServer = txtSrcImageServer.Text
+        My.Settings.ImageSource = txtImageSource.Text
+        My.Settings.DestSql = txtDestSql.Text
+        My.Settings.DestDatabase = txtDestDatabase.Text
+        My.Settings.DestImages = txtDestImages.Text
+        My.Settings.SharedServer = txtSharedServer.Text
+        My.Settings.LogFolder = txtLogFolder.Text
+        My.Settings.Save()
+    End Sub
+
+    ''' <summary>
+    ''' Appends a time-stamped line to ConversionLog.txt in the log folder (no file while no existing
+    ''' folder is typed) and shows the message on lblStatus.
+    ''' </summary>
+    Public Sub WriteLogEntry(message As String)
+        If Directory.Exists(txtLogFolder.Text) Then
+            File.AppendAllText(Path.Combine(txtLogFolder.Text, "ConversionLog.txt"), String.Format("{0:yyyy-MM-dd HH:mm:ss} {1}{2}", Now, message, Environment.NewLine))
+        End If
+        lblStatus.Text = message
+        lblStatus.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Lists the destination's department names in cboDepartments.
+    ''' </summary>
+    Public Sub LoadDepartments()
+        FillFromDestination(cboDepartments, "SELECT Name FROM Departments ORDER BY Name")
+    End Sub
+
+    ''' <summary>
+    ''' Lists the destination's instrument names in cboInstruments.
+    ''' </summary>
+    Public Sub LoadInstruments()
+        FillFromDestination(cboInstruments, "SELECT Name FROM Instruments ORDER BY Name")
+    End Sub
+
+    ''' <summary>
+    ''' Lists the destination's department names in cboDeptImageList.
+    ''' </summary>
+    Public Sub LoadImageDepartmentList()
+        FillFromDestination(cboDeptImageList, "SELECT Name FROM Departments ORDER BY Name")
+    End Sub
+
+    Private Sub FillFromDestination(cboList As ComboBox, sql As String)
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+
+        cboList.Items.Clear()
+        Using sqlCon As New SqlConnection(Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer))
+            sqlCon.Open()
+            Using sqlComm As New SqlCommand(sql, sqlCon)
+                Using reader As SqlDataReader = sqlComm.ExecuteReader()
+                    While reader.Read()
+                        cboList.Items.Add(reader("Name").ToString)
+                    End While
+                End Using
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Runs the ticked conversion areas in order from the source chosen by radDb/radTxt into the
+    ''' destination typed on the form. An area that throws is logged and the next one runs; ticking
+    ''' Cancel stops the run after the current area.
+    ''' </summary>
+    Private Sub btnConvert_Click(sender As System.Object, e As System.EventArgs) Handles btnConvert.Click
+        Dim destServer As String = txtDestSql.Text
+        Dim destDB As String = txtDestDatabase.Text
+        Dim sqlDestConnection As New SqlConnection(Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer))
+        Dim conSrc As Object = Nothing
+        Dim sOpening As String = "destination"
+        Dim bOpened As Boolean
+        Dim sMessage As String
+
+        CheckBoxCancel.Checked = False
+        Me.Cursor = Cursors.WaitCursor
+        Try
+            sqlDestConnection.Open()
+            ConversionStorage.DataController.CreateConnectionString(destServer, destDB)
+            sOpening = "source"
+            If radDb.Checked Then
+                SetOLEMarriageVariables()
+                SetOLEBirthVariables()
+                SetOLEDeathVariables()
+                SetOLEBrandVariables()
+                SetOLEOtherVariables()
+                ' Mono's OleDbConnection throws "OleDb is not implemented" and its finalizer throws again,
+                ' which would end the process, so under Mono none is created.
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then Throw New NotImplementedException("OleDb is not implemented.")
+                conSrc = New OleDb.OleDbConnection(String.Format("Provider=SQLOLEDB;Data Source={0};Initial Catalog={1};Integrated Security=SSPI;", txtSrcServer.Text, txtSrcData.Text))
+            Else
+                SetODBCVariables()
+                conSrc = New OdbcConnection(String.Format("Driver={{Microsoft Text Driver (*.txt; *.csv)}};Dbq={0};Extensions=asc,csv,tab,txt;", txtSrcFiles.Text))
+            End If
+            conSrc.Open()
+            bOpened = True
+        Catch ex As Exception
+            sMessage = String.Format("Could not open the {0}: {1}", sOpening, ex.Message)
+            WriteLogEntry(sMessage)
+            Me.Cursor = Cursors.Default
+            MessageBox.Show(sMessage, "Connection failed", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+
+        If bOpened Then
+            Dim chkAreas As CheckBox() = {chkInst, chkUpdateInstruments, chkSubdiv, chkCust, chkDocs, chkSubDivLegal, chkTownshipLegal, chkPropLegal, chkLegalRemarks, chkRelated}
+            Dim areaRoutines As Action(Of Object, SqlConnection)() = {AddressOf ConvertInstruments, AddressOf UpdateInstruments, AddressOf ConvertSubdivisions, AddressOf ConvertCustomers,
+                Sub(src, dest) If cboDepartments.Text = MARRIAGE_DEPT_NAME Then ConvertMarriageLicenses(src, dest) Else ConvertDocuments(src, dest),
+                AddressOf ConvertSubDivisionLegals, AddressOf ConvertTownshipLegals, AddressOf ConvertPropertyLegals, AddressOf ConvertLegalRemarks, AddressOf ConvertRelatedDocs}
+            For i As Integer = 0 To chkAreas.Length - 1
+                If CheckBoxCancel.Checked Then Exit For
+                If chkAreas(i).Checked Then
+                    Try
+                        areaRoutines(i)(conSrc, sqlDestConnection)
+                    Catch ex As Exception
+                        WriteLogEntry(String.Format("{0} failed: {1}", chkAreas(i).Text, ex.Message))
+                    End Try
+                End If
+            Next
+        End If
+
+        If conSrc IsNot Nothing Then conSrc.Close()
+        sqlDestConnection.Close()
+        Me.Cursor = Cursors.Default
+        If bOpened Then
+            sMessage = If(CheckBoxCancel.Checked, "Conversion cancelled", "Conversion finished")
+            lblStatus.Text = sMessage
+            MessageBox.Show(sMessage, "Conversion", MessageBoxButtons.OK, MessageBoxIcon.Information)
         End If
     End Sub
 End Class

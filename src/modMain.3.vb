@@ -36,8 +36,7 @@ Partial Module modMain
             '****************************************************************************************************
             Dim sDocNumber As String = "Unknown"
             If Not String.IsNullOrEmpty(sDocNumberField) Then
-                Dim nDocNumber As Decimal = GetDataFieldAsDecimal(dataReader, sDocNumberField, logsList, log)
-                sDocNumber = nDocNumber.ToString
+                sDocNumber = GetDataField(dataReader, sDocNumberField)
                 If String.IsNullOrEmpty(sDocNumber) Then sDocNumber = GetDataField(dataReader, sBackupDocNumberField)
                 If String.IsNullOrEmpty(sDocNumber) Then sDocNumber = "Unknown"
                 ' The log keeps the number as read, before cleaning, so log entries match the
@@ -68,8 +67,8 @@ Partial Module modMain
                 instValidator.setCode(String.Format("UNKNOWN-{0}", nDocInstCode.ToString), String.Format("Unknown Instrument: {0}", nDocInstCode.ToString), logsList)
                 Dim newInstrument As Instrument = instValidator.Validate()
                 InsertInstrument(newInstrument)
-                instMap.Add(nDocInstCode, CStr(nDocInstCode))
-                instIDLookup = nDocInstCode.ToString
+                instMap.Add(nDocInstCode, newInstrument.Code)
+                instIDLookup = newInstrument.Code
                 logsList.Add(ConversionLogWriter.CreateLogEntry(log, "Instrument code not found, new instrument has been inserted into instruments table.", ex, newInstrument.Name, CStr(nDocInstCode), EventType.Data_Correction))
             End Try
 
@@ -423,6 +422,8 @@ Partial Module modMain
             ' This failure log always carries docID 0 and includes the inner exception text when
             ' there is one.
             WriteConversionLog(0, log.DocNumber, InstCode, instIDLookup, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), "Exception occurred creating document record", ConversionSections.Documents.ToString, EventType.Exception.ToString)
+            ConversionLogProvider.StoreConversionLogs(logsList)
+            logsList.Clear()
         End Try
 
     End Sub

@@ -127,6 +127,10 @@ Partial Module modMain
 
             End If
 
+            If conversionLogs.Any Then
+                ConversionStorage.DataController.ConversionLogProvider.StoreConversionLogs(conversionLogs)
+            End If
+
         Catch ex As Exception
             ' Any failure is logged against this row only, and the calling loop goes on with the
             ' next row.

@@ -308,17 +308,52 @@ GO
 
 -- Marriage licenses (MarriageLicenses, MarriageParties, MarriagePartyParents, MarriagePartyRaces, MarriageWitnesses)
 CREATE TABLE [dbo].[MarriageLicenses] (
-    [LicenseID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY
+    [LicenseID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [DocID] INT NOT NULL,
+    [LicenseNumber] NVARCHAR(20) NOT NULL,
+    [ApplicationDate] DATETIME NULL,
+    [MarriageDate] DATETIME NULL,
+    [RecordedDate] DATETIME NULL,
+    [CeremonyType] NVARCHAR(50) NULL,
+    [CeremonyCity] NVARCHAR(50) NULL,
+    [CeremonyCounty] NVARCHAR(50) NULL,
+    [PerformedBy] NVARCHAR(100) NULL,
+    [Book] NVARCHAR(30) NULL,
+    [Page] NVARCHAR(10) NULL
 )
 GO
 
 CREATE TABLE [dbo].[MarriageParties] (
-    [PartyID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY
+    [PartyID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [LicenseID] INT NULL,
+    [Type] INT NOT NULL,
+    [FirstName] NVARCHAR(50) NULL,
+    [MiddleName] NVARCHAR(50) NULL,
+    [LastName] NVARCHAR(100) NULL,
+    [Suffix] NVARCHAR(10) NULL,
+    [MaidenName] NVARCHAR(50) NULL,
+    [SSN] NVARCHAR(11) NULL,
+    [DOB] DATETIME NULL,
+    [Birthplace] NVARCHAR(100) NULL,
+    [MarriageCount] INT NULL,
+    [DateEnded] DATETIME NULL,
+    [EndReason] NVARCHAR(50) NULL,
+    [Race] NVARCHAR(50) NULL,
+    [Street] NVARCHAR(100) NULL,
+    [City] NVARCHAR(50) NULL,
+    [State] NVARCHAR(2) NULL,
+    [County] NVARCHAR(50) NULL,
+    [College] NVARCHAR(20) NULL,
+    [Education] NVARCHAR(20) NULL
 )
 GO
 
 CREATE TABLE [dbo].[MarriagePartyParents] (
-    [ParentID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY
+    [ParentID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [PartyID] INT NOT NULL,
+    [Type] NVARCHAR(10) NOT NULL,
+    [Name] NVARCHAR(100) NOT NULL,
+    [Birthplace] NVARCHAR(100) NULL
 )
 GO
 
@@ -328,7 +363,15 @@ CREATE TABLE [dbo].[MarriagePartyRaces] (
 GO
 
 CREATE TABLE [dbo].[MarriageWitnesses] (
-    [WitnessID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY
+    [WitnessID] INT IDENTITY(1,1) NOT NULL PRIMARY KEY,
+    [LicenseID] INT NULL,
+    [Type] INT NOT NULL,
+    [Name] NVARCHAR(100) NOT NULL,
+    [Street] NVARCHAR(100) NULL,
+    [City] NVARCHAR(50) NULL,
+    [State] NVARCHAR(2) NULL,
+    [Zip] NVARCHAR(10) NULL,
+    [Title] NVARCHAR(50) NULL
 )
 GO
 
