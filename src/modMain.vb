@@ -674,43 +674,48 @@ Partial Module modMain
         'fees tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_fees_tab'"
         cmdDest.CommandText = sql
-        ' The second "=" is a comparison, not an assignment, so each of these flags is True only
-        ' when its option text equals the main tab's raw value held in temp. Unlike the main tab,
-        ' no "yes"/"true" test is applied here.
-        showDefault = temp = cmdDest.ExecuteScalar.ToString
+        ' Each tab takes the same "yes"/"true" test as the main tab.
+        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
         tabDefaults.ShowFees = showDefault
 
         'relating tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_relating_tab'"
         cmdDest.CommandText = sql
-        showDefault = temp = cmdDest.ExecuteScalar.ToString
+        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
         tabDefaults.ShowRelating = showDefault
 
         'legals tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_legals_tab'"
         cmdDest.CommandText = sql
-        showDefault = temp = cmdDest.ExecuteScalar.ToString
+        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
         tabDefaults.ShowLegals = showDefault
 
         'extended tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_ext_tab'"
         cmdDest.CommandText = sql
-        showDefault = temp = cmdDest.ExecuteScalar.ToString
+        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
         tabDefaults.ShowExtendedFields = showDefault
 
         'assessor tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_assessor_tab'"
         cmdDest.CommandText = sql
-        showDefault = temp = cmdDest.ExecuteScalar.ToString
+        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
         tabDefaults.ShowAssessorNumber = showDefault
 
         'collateral tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_collateral_tab'"
         cmdDest.CommandText = sql
-        showDefault = temp = cmdDest.ExecuteScalar.ToString
+        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
         tabDefaults.ShowCollaterals = showDefault
 
         Return tabDefaults
+    End Function
+
+    ''' <summary>
+    ''' True when an option text reads "yes" or "true", ignoring case.
+    ''' </summary>
+    Private Function IsShownOption(optionValue As String) As Boolean
+        Return String.Equals(optionValue, "yes", StringComparison.OrdinalIgnoreCase) OrElse optionValue.Equals("true", StringComparison.OrdinalIgnoreCase)
     End Function
 
 
