@@ -507,7 +507,12 @@ Partial Public Class frmMain
             sw.Flush()
             sw.Close()
             ' Starting a .txt path opens it in the program Windows associates with that extension.
-            System.Diagnostics.Process.Start(sFileName)
+            ' Mono does not hand a document on to xdg-open itself, so there the file goes to it directly.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                System.Diagnostics.Process.Start("xdg-open", """" & Path.Combine(txtLogFolder.Text, "TruncationSQL.txt") & """")
+            Else
+                System.Diagnostics.Process.Start(sFileName)
+            End If
         End If
     End Sub
 

@@ -68,9 +68,10 @@ Partial Public Class DataController
     ''' </summary>
     Public Class Instruments
         ''' <summary>
-        ''' Inserts one instrument.
+        ''' Inserts one instrument; Nothing (a record that failed validation) stores nothing.
         ''' </summary>
         Public Shared Sub StoreInstrument(instrument As Instrument)
+            If instrument Is Nothing Then Return
             Execute("INSERT INTO Instruments (Name, Code, ShowMainTab, ShowAssessorTab, ShowRelatingTab, ShowLegalsTab, ShowExtendedTab, ShowFeeTab, ShowCollateralTab) VALUES (@Name, @Code, @Main, @Assessor, @Relating, @Legals, @Extended, @Fee, @Collateral)",
                     "@Name", instrument.Name, "@Code", instrument.Code, "@Main", instrument.ShowMainTab, "@Assessor", instrument.ShowAssessorTab,
                     "@Relating", instrument.ShowRelatingTab, "@Legals", instrument.ShowLegalsTab, "@Extended", instrument.ShowExtendedTab,
@@ -83,9 +84,10 @@ Partial Public Class DataController
     ''' </summary>
     Public Class Subdivisions
         ''' <summary>
-        ''' Inserts one subdivision.
+        ''' Inserts one subdivision; Nothing stores nothing.
         ''' </summary>
         Public Shared Sub StoreSubdivision(subdivision As Subdivision)
+            If subdivision Is Nothing Then Return
             Execute("INSERT INTO Subdivisions (Name, Code) VALUES (@Name, @Code)", "@Name", subdivision.Name, "@Code", subdivision.Code)
         End Sub
     End Class
@@ -95,9 +97,10 @@ Partial Public Class DataController
     ''' </summary>
     Public Class Customers
         ''' <summary>
-        ''' Inserts one customer.
+        ''' Inserts one customer; Nothing stores nothing.
         ''' </summary>
         Public Shared Sub StoreCustomer(customer As Customer)
+            If customer Is Nothing Then Return
             Execute("INSERT INTO Customers (Name, Address1, Address2, City, State, Zip, Phone, Fax, Email, Credit, Debit, PrintReturnLabels, ExternalID, Contact, Notes, EmailReceipts, SelectionName) " &
                     "VALUES (@Name, @Address1, @Address2, @City, @State, @Zip, @Phone, @Fax, @Email, @Credit, @Debit, @PrintReturnLabels, @ExternalID, @Contact, @Notes, @EmailReceipts, @SelectionName)",
                     "@Name", customer.CustName, "@Address1", customer.CustAddress1, "@Address2", customer.CustAddress2, "@City", customer.CustCity,

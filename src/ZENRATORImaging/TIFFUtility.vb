@@ -30,6 +30,9 @@ Public Class TIFFUtility
         If Not destinationPath.EndsWith("\") Then
             destinationPath &= "\"
         End If
+        ' GDI+ under Mono opens paths natively, where MONO_IOMAP does not turn "\" into "/".
+        destinationPath = destinationPath.Replace("\"c, Path.DirectorySeparatorChar)
+        multiPageFile = multiPageFile.Replace("\"c, Path.DirectorySeparatorChar)
 
         For Each encoder As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
             If encoder.MimeType = "image/tiff" Then
@@ -87,6 +90,9 @@ Public Class TIFFUtility
         If Not destinationPath.EndsWith("\") Then
             destinationPath &= "\"
         End If
+        ' GDI+ under Mono opens paths natively, where MONO_IOMAP does not turn "\" into "/".
+        destinationPath = destinationPath.Replace("\"c, Path.DirectorySeparatorChar)
+        multiPageFile = multiPageFile.Replace("\"c, Path.DirectorySeparatorChar)
 
         For Each encoder As System.Drawing.Imaging.ImageCodecInfo In System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
             If encoder.MimeType = "image/tiff" Then
@@ -175,7 +181,7 @@ Public Class TIFFUtility
                 Dept = Dept & "\"
             End If
 
-            If Not Directory.Exists(realImageDir & "\" & currentRecord) Then
+            If Not Directory.Exists(realImageDir & "\" & Dept & currentRecord) Then
                 Directory.CreateDirectory(realImageDir & "\" & Dept & currentRecord)
             End If
 

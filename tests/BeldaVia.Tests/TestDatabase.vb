@@ -115,6 +115,21 @@ Public Class TestDatabase
         End Try
     End Function
 
+    ''' <summary>
+    ''' Serves the folder's text files through the text-driver stand-in (stubs/TextDriver/serve.sh) and
+    ''' sets the settings it prints in this process, so the program's text-driver connection reads them.
+    ''' </summary>
+    Public Shared Sub ServeTextFolder(folder As String)
+        Dim serve As Process = Process.Start(New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}""", Path.Combine(Root, "stubs", "TextDriver", "serve.sh"), folder)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim sOutput As String = serve.StandardOutput.ReadToEnd()
+        serve.WaitForExit()
+        Assert.Equal(0, serve.ExitCode)
+        For Each sLine As String In sOutput.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            Dim aSetting As String() = sLine.Replace("export ", "").Split({"="c}, 2)
+            Environment.SetEnvironmentVariable(aSetting(0), aSetting(1))
+        Next
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         Connection.Dispose()
     End Sub
