@@ -13,6 +13,6 @@ dotnet build -v q stubs/SqlServer/SqlServerStandIn.vbproj
 DATA=${SQLSERVER_STANDIN_DATA:-/tmp/sqlserver-standin}
 [ -f "$DATA/${DATABASE,,}.db" ] || mono "$STANDIN" --create "$DATABASE" --script src/Database/Destination.sql
 mono "$STANDIN" & STANDIN_PID=$!
-trap 'kill $STANDIN_PID' EXIT
+trap 'kill $STANDIN_PID 2>/dev/null || true' EXIT
 if [ -n "${DISPLAY:-}" ]; then mono src/bin/Debug/net48/BeldaVia.exe
 else xvfb-run -a -s "-screen 0 1024x768x24" mono src/bin/Debug/net48/BeldaVia.exe; fi
