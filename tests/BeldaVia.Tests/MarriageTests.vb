@@ -1,5 +1,4 @@
 Imports System.Data.Odbc
-Imports System.Windows.Forms
 Imports ConversionStorage.Domain
 
 Public Class MarriageTests

@@ -1,5 +1,4 @@
 Imports System.Text.RegularExpressions
-Imports System.Windows.Forms
 Imports BeldaVia
 
 Public Class ReportTests

@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports BeldaVia.ZENRATORImaging
 
 Public Class TiffUtilityTests
