@@ -80,7 +80,7 @@ Partial Module modMain
     Public Function InsertDocRecord(con As SqlConnection, doc As Document) As Integer
         Dim sNames() As String = DataController.Documents.Names
         Try
-            Return ExecuteOnConnection(con, "INSERT INTO Documents (" & String.Join(", ", sNames) & ") VALUES (@" & String.Join(", @", sNames) & ")",
+            Return DataController.ExecuteOn(con, "INSERT INTO Documents (" & String.Join(", ", sNames) & ") VALUES (@" & String.Join(", @", sNames) & ")",
                                        DataController.Documents.Values(doc))
         Catch ex As Exception
             WriteConversionLog(0, doc.DocNumber, String.Empty, String.Empty, ex.Message, If(ex.InnerException Is Nothing, String.Empty, ex.InnerException.ToString), "Exception occurred writing document record", ConversionSections.Documents.ToString, EventType.Exception.ToString)
@@ -92,7 +92,7 @@ Partial Module modMain
     ''' Inserts the EventLog row that records the document as converted.
     ''' </summary>
     Public Sub InsertEventLogs(con As SqlConnection, docID As Integer, docNumber As String, eventType As Integer, userID As Integer)
-        ExecuteOnConnection(con, "INSERT INTO EventLog (DocID, DocNumber, EventType, UserID, EventDateTime) VALUES (@DocID, @DocNumber, @EventType, @UserID, @EventDateTime)",
+        DataController.ExecuteOn(con, "INSERT INTO EventLog (DocID, DocNumber, EventType, UserID, EventDateTime) VALUES (@DocID, @DocNumber, @EventType, @UserID, @EventDateTime)",
                             "@DocID", docID, "@DocNumber", docNumber, "@EventType", eventType, "@UserID", userID, "@EventDateTime", Now)
     End Sub
 
@@ -100,9 +100,9 @@ Partial Module modMain
     ''' Inserts the ReceiptItems row and the Transactions row for the document's fee.
     ''' </summary>
     Public Sub InsertFees(con As SqlConnection, receiptID As Integer, docID As Integer, instrumentID As Integer, deptID As Integer, amount As Decimal)
-        ExecuteOnConnection(con, "INSERT INTO ReceiptItems (ReceiptID, DocID, InstrumentID, DepartmentID, Amount) VALUES (@ReceiptID, @DocID, @InstrumentID, @DepartmentID, @Amount)",
+        DataController.ExecuteOn(con, "INSERT INTO ReceiptItems (ReceiptID, DocID, InstrumentID, DepartmentID, Amount) VALUES (@ReceiptID, @DocID, @InstrumentID, @DepartmentID, @Amount)",
                             "@ReceiptID", receiptID, "@DocID", docID, "@InstrumentID", instrumentID, "@DepartmentID", deptID, "@Amount", amount)
-        ExecuteOnConnection(con, "INSERT INTO Transactions (ReceiptID, DocID, Amount, TransactionDateTime) VALUES (@ReceiptID, @DocID, @Amount, @TransactionDateTime)",
+        DataController.ExecuteOn(con, "INSERT INTO Transactions (ReceiptID, DocID, Amount, TransactionDateTime) VALUES (@ReceiptID, @DocID, @Amount, @TransactionDateTime)",
                             "@ReceiptID", receiptID, "@DocID", docID, "@Amount", amount, "@TransactionDateTime", Now)
     End Sub
 
@@ -110,7 +110,7 @@ Partial Module modMain
     ''' Sets the instrument and amount of the document's ReceiptItems rows on this receipt.
     ''' </summary>
     Public Sub UpdateConvertedReceiptItems(con As SqlConnection, docID As Integer, receiptID As Integer, instrumentID As Integer, amount As Decimal)
-        ExecuteOnConnection(con, "UPDATE ReceiptItems SET InstrumentID = @InstrumentID, Amount = @Amount WHERE DocID = @DocID AND ReceiptID = @ReceiptID",
+        DataController.ExecuteOn(con, "UPDATE ReceiptItems SET InstrumentID = @InstrumentID, Amount = @Amount WHERE DocID = @DocID AND ReceiptID = @ReceiptID",
                             "@InstrumentID", instrumentID, "@Amount", amount, "@DocID", docID, "@ReceiptID", receiptID)
     End Sub
 
@@ -118,21 +118,8 @@ Partial Module modMain
     ''' Sets the amount of the document's Transactions rows on this receipt.
     ''' </summary>
     Public Sub UpdateConvertedTransactions(con As SqlConnection, docID As Integer, receiptID As Integer, amount As Decimal)
-        ExecuteOnConnection(con, "UPDATE Transactions SET Amount = @Amount WHERE DocID = @DocID AND ReceiptID = @ReceiptID",
+        DataController.ExecuteOn(con, "UPDATE Transactions SET Amount = @Amount WHERE DocID = @DocID AND ReceiptID = @ReceiptID",
                             "@Amount", amount, "@DocID", docID, "@ReceiptID", receiptID)
     End Sub
-
-    ''' <summary>
-    ''' Runs one statement on con with its parameters given as name and value pairs; Nothing is
-    ''' stored as NULL. Returns the number of rows changed.
-    ''' </summary>
-    Private Function ExecuteOnConnection(con As SqlConnection, sql As String, ParamArray values() As Object) As Integer
-        Using cmd As New SqlCommand(sql, con)
-            For i As Integer = 0 To values.Length - 2 Step 2
-                cmd.Parameters.AddWithValue(CStr(values(i)), If(values(i + 1), DBNull.Value))
-            Next
-            Return cmd.ExecuteNonQuery()
-        End Using
-    End Function
 
 End Module

@@ -242,10 +242,7 @@ Partial Public Module GlobalMethods
     ''' there is no row or the value is NULL.
     ''' </summary>
     Private Function GetScalarInteger(con As SqlConnection, sSql As String, ParamArray aParams As Object()) As Integer
-        Using cmd As New SqlCommand(sSql, con)
-            For i As Integer = 0 To aParams.Length - 2 Step 2
-                cmd.Parameters.AddWithValue(CStr(aParams(i)), aParams(i + 1))
-            Next
+        Using cmd As SqlCommand = ConversionStorage.DataController.NewCommand(con, sSql, aParams)
             Dim oResult As Object = cmd.ExecuteScalar()
             If oResult Is Nothing OrElse IsDBNull(oResult) Then Return 0
             Return Convert.ToInt32(oResult)
@@ -350,6 +347,17 @@ Partial Public Module GlobalMethods
             End Using
         End Using
         Return stateMap
+    End Function
+
+    ''' <summary>
+    ''' The abbreviation of a full state name (e.g. "MONTANA" gives "MT", ignoring case) as the
+    ''' destination's States hold it; other text comes back trimmed as it is.
+    ''' </summary>
+    Public Function AbbreviateState(con As SqlConnection, state As String) As String
+        Dim sState As String = If(state, String.Empty).Trim
+        If sState.Length <= 2 Then Return sState
+        Dim match As Tuple(Of String, String) = GetStateMap(con).FirstOrDefault(Function(st) st.Item1.Equals(sState, StringComparison.OrdinalIgnoreCase))
+        Return If(match Is Nothing, sState, match.Item2)
     End Function
 
     ''' <summary>

@@ -160,12 +160,7 @@ Public Class MarriagePartiesValidator
     ''' Up to 2 characters.
     ''' </summary>
     Public Sub setState(con As SqlConnection, ByVal State As String, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-        State = If(State, String.Empty).Trim
-        If State.Length > 2 Then
-            Dim match As Tuple(Of String, String) = GetStateMap(con).FirstOrDefault(Function(st) st.Item1.Equals(State, StringComparison.OrdinalIgnoreCase))
-            If match IsNot Nothing Then State = match.Item2
-        End If
-        sState = CheckStringForLengthError(State, "State", 2, logs, logTemplate)
+        sState = CheckStringForLengthError(AbbreviateState(con, State), "State", 2, logs, logTemplate)
     End Sub
 
     ''' <summary>

@@ -33,7 +33,17 @@ Partial Public Class DataController
     ''' as NULL. Returns the number of rows changed.
     ''' </summary>
     Public Shared Function Execute(sql As String, ParamArray values() As Object) As Integer
-        Using con As SqlConnection = OpenConnection(), cmd As SqlCommand = NewCommand(con, sql, values)
+        Using con As SqlConnection = OpenConnection()
+            Return ExecuteOn(con, sql, values)
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' Runs one statement with its parameters on the given open connection. Returns the number of
+    ''' rows changed.
+    ''' </summary>
+    Public Shared Function ExecuteOn(con As SqlConnection, sql As String, ParamArray values() As Object) As Integer
+        Using cmd As SqlCommand = NewCommand(con, sql, values)
             Return cmd.ExecuteNonQuery()
         End Using
     End Function
@@ -51,7 +61,10 @@ Partial Public Class DataController
         Return dtResult
     End Function
 
-    Private Shared Function NewCommand(con As SqlConnection, sql As String, values() As Object) As SqlCommand
+    ''' <summary>
+    ''' A command on con with its parameters given as name and value pairs; Nothing is sent as NULL.
+    ''' </summary>
+    Public Shared Function NewCommand(con As SqlConnection, sql As String, ParamArray values() As Object) As SqlCommand
         Dim cmd As New SqlCommand(sql, con)
         For i As Integer = 0 To values.Length - 2 Step 2
             cmd.Parameters.AddWithValue(CStr(values(i)), If(values(i + 1), DBNull.Value))
@@ -61,6 +74,27 @@ Partial Public Class DataController
 
     Private Shared Function Field(row As DataRow, name As String) As Object
         Return If(IsDBNull(row(name)), Nothing, row(name))
+    End Function
+
+    ''' <summary>
+    ''' The first row of the table matching the condition (ordered by its key) as a T: each column
+    ''' goes into the property of the same name, the key also into ID where T has one. Nothing when
+    ''' there is none.
+    ''' </summary>
+    Private Shared Function ReadRow(Of T As {Class, New})(table As String, key As String, condition As String, ParamArray values() As Object) As T
+        Dim dtRows As DataTable = Query(String.Format("SELECT TOP 1 * FROM {0} WHERE {1} ORDER BY [{2}]", table, condition, key), values)
+        If dtRows.Rows.Count = 0 Then Return Nothing
+        Dim item As New T
+        Dim idProp As Reflection.PropertyInfo = GetType(T).GetProperty("ID")
+        If idProp IsNot Nothing Then idProp.SetValue(item, CInt(dtRows.Rows(0)(key)))
+        For Each column As DataColumn In dtRows.Columns
+            Dim prop As Reflection.PropertyInfo = GetType(T).GetProperty(column.ColumnName)
+            Dim value As Object = Field(dtRows.Rows(0), column.ColumnName)
+            If prop IsNot Nothing AndAlso prop.Name <> "ID" AndAlso value IsNot Nothing Then
+                prop.SetValue(item, CTypeDynamic(value, If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)))
+            End If
+        Next
+        Return item
     End Function
 
     ''' <summary>
@@ -200,15 +234,7 @@ Partial Public Class DataController
         ''' The document with this number in this department, Nothing when there is none.
         ''' </summary>
         Public Shared Function GetDocument(docNumber As String, deptID As Integer) As Document
-            Dim dtRows As DataTable = Query("SELECT TOP 1 * FROM Documents WHERE DocNumber = @DocNumber AND DepartmentID = @DepartmentID ORDER BY DocID", "@DocNumber", docNumber, "@DepartmentID", deptID)
-            If dtRows.Rows.Count = 0 Then Return Nothing
-            Dim doc As New Document With {.DocID = CInt(dtRows.Rows(0)("DocID"))}
-            For Each sName As String In Names
-                Dim value As Object = Field(dtRows.Rows(0), sName)
-                Dim prop As Reflection.PropertyInfo = GetType(Document).GetProperty(sName)
-                If value IsNot Nothing Then prop.SetValue(doc, CTypeDynamic(value, If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)))
-            Next
-            Return doc
+            Return ReadRow(Of Document)("Documents", "DocID", "DocNumber = @DocNumber AND DepartmentID = @DepartmentID", "@DocNumber", docNumber, "@DepartmentID", deptID)
         End Function
 
         ''' <summary>

@@ -39,24 +39,6 @@ Partial Public Class DataController
     End Sub
 
     ''' <summary>
-    ''' The first row matching the condition as a T, Nothing when there is none.
-    ''' </summary>
-    Private Shared Function ReadMarriageRow(Of T As {Class, New})(table As String, key As String, condition As String, ParamArray values() As Object) As T
-        Dim dtRows As DataTable = Query(String.Format("SELECT TOP 1 * FROM {0} WHERE {1} ORDER BY [{2}]", table, condition, key), values)
-        If dtRows.Rows.Count = 0 Then Return Nothing
-        Dim item As New T
-        GetType(T).GetProperty("ID").SetValue(item, CInt(dtRows.Rows(0)(key)))
-        For Each column As DataColumn In dtRows.Columns
-            Dim prop As Reflection.PropertyInfo = GetType(T).GetProperty(column.ColumnName)
-            Dim value As Object = Field(dtRows.Rows(0), column.ColumnName)
-            If prop IsNot Nothing AndAlso prop.Name <> "ID" AndAlso value IsNot Nothing Then
-                prop.SetValue(item, CTypeDynamic(value, If(Nullable.GetUnderlyingType(prop.PropertyType), prop.PropertyType)))
-            End If
-        Next
-        Return item
-    End Function
-
-    ''' <summary>
     ''' MarriageLicenses table.
     ''' </summary>
     Public Class MarriageLicenses
@@ -71,7 +53,7 @@ Partial Public Class DataController
         ''' The license of this document, Nothing when there is none.
         ''' </summary>
         Public Shared Function GetMarriageLicense(docID As Integer) As Domain.MarriageLicense
-            Return ReadMarriageRow(Of Domain.MarriageLicense)("MarriageLicenses", "LicenseID", "DocID = @DocID", "@DocID", docID)
+            Return ReadRow(Of Domain.MarriageLicense)("MarriageLicenses", "LicenseID", "DocID = @DocID", "@DocID", docID)
         End Function
 
         ''' <summary>
@@ -97,7 +79,7 @@ Partial Public Class DataController
         ''' The first party of this license and type, Nothing when there is none.
         ''' </summary>
         Public Shared Function GetMarriageParty(licenseId As Integer?, type As Integer) As Domain.MarriageParty
-            Return ReadMarriageRow(Of Domain.MarriageParty)("MarriageParties", "PartyID", "ISNULL(LicenseID, 0) = @LicenseID AND [Type] = @Type", "@LicenseID", If(licenseId, 0), "@Type", type)
+            Return ReadRow(Of Domain.MarriageParty)("MarriageParties", "PartyID", "ISNULL(LicenseID, 0) = @LicenseID AND [Type] = @Type", "@LicenseID", If(licenseId, 0), "@Type", type)
         End Function
 
         ''' <summary>
@@ -123,7 +105,7 @@ Partial Public Class DataController
         ''' The party's parent of this type ("Mother" or "Father"), Nothing when there is none.
         ''' </summary>
         Public Shared Function GetMarriagePartyParent(partyId As Integer, type As String) As Domain.MarriagePartyParent
-            Return ReadMarriageRow(Of Domain.MarriagePartyParent)("MarriagePartyParents", "ParentID", "PartyID = @PartyID AND [Type] = @Type", "@PartyID", partyId, "@Type", type)
+            Return ReadRow(Of Domain.MarriagePartyParent)("MarriagePartyParents", "ParentID", "PartyID = @PartyID AND [Type] = @Type", "@PartyID", partyId, "@Type", type)
         End Function
 
         ''' <summary>
@@ -142,7 +124,7 @@ Partial Public Class DataController
         ''' The witness of this license with this name and type, Nothing when there is none.
         ''' </summary>
         Public Shared Function GetMarriageWitness(licenseId As Integer?, name As String, type As Integer) As Domain.MarriageWitness
-            Return ReadMarriageRow(Of Domain.MarriageWitness)("MarriageWitnesses", "WitnessID", "ISNULL(LicenseID, 0) = @LicenseID AND Name = @Name AND [Type] = @Type",
+            Return ReadRow(Of Domain.MarriageWitness)("MarriageWitnesses", "WitnessID", "ISNULL(LicenseID, 0) = @LicenseID AND Name = @Name AND [Type] = @Type",
                                                            "@LicenseID", If(licenseId, 0), "@Name", If(name, String.Empty), "@Type", type)
         End Function
 
