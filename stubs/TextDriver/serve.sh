@@ -22,7 +22,7 @@ if ! odbcinst -q -d -n "$DRIVER" >/dev/null 2>&1; then
 fi
 
 pg_lsclusters -h | while read -r VER NAME _ STATUS _; do
-    [ "$STATUS" = online ] || pg_ctlcluster "$VER" "$NAME" start
+    [ "$STATUS" = online ] || pg_ctlcluster "$VER" "$NAME" start >&2
 done
 
 runuser -u postgres -- psql -h "$SOCKDIR" -U postgres -d postgres -q -v ON_ERROR_STOP=1 -v role="$ROLE" -v db="$DB" >/dev/null <<'SQL'
