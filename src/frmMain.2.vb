@@ -211,6 +211,7 @@ Partial Public Class frmMain
         l.DatabaseName = txtDestDatabase.Text
         l.con = GlobalMethods.SharedConnection
         l.ShowDialog()
+        l.Dispose()
     End Sub
 
     Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles CheckSourceToolStripMenuItem1.Click
@@ -417,10 +418,11 @@ Partial Public Class frmMain
             Try
                 sqlTran.Rollback()
             Catch ex2 As Exception
-                MessageBox.Show(String.Format("Exception occured while rolling back transaction: {0}", ex.ToString), _
+                MessageBox.Show(String.Format("Exception occured while rolling back transaction: {0}", ex2.ToString), _
                             "Rollback failed", _
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
             End Try
+            sqlCon.Close()
         End Try
 
         ' The success message appears only when neither the batch nor the commit threw.

@@ -711,7 +711,6 @@ Partial Public Class frmMain
         deathInformantField = ""
         deathMaidenNameField = ""
         deathDocNumField = ""
-        deathRecDateField = ""
         deathDocBookField = "Book"
         deathDocPageField = "Page"
         deathDocVolCertField = "Volume"

@@ -210,6 +210,7 @@ Partial Module modMain
             ProcessSubdivisions(DRdr, sqlDestConnection, progress)
 
         Loop
+        DRdr.Close()
 
         sqlDestcommand.Dispose()
         oleDbCommand.Dispose()
@@ -290,6 +291,7 @@ Partial Module modMain
                 progress.incrementCount()
                 ProcessCustomers(DRdr, sqlDestConnection, progress, Nothing, stateMap)
             End While
+            DRdr.Close()
         End If
 
         ' This runs even after a cancel, so selection names are fixed for whatever customers were

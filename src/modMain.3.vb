@@ -185,7 +185,7 @@ Partial Module modMain
                 sReturnCity = sReturnCity.Replace("PALM HARBOR FL", "PALM HARBOR, FL")
                 sReturnCity = sReturnCity.Replace("PALM, HARBOR FL", "PALM HARBOR, FL")
                 sReturnCity = sReturnCity.Replace("ALEXANDRIA VA", "ALEXANDRIA, VA")
-                sReturnCity = sReturnCity.Replace("IDAHO, FALLS", "IDAHO, FALLS")
+                sReturnCity = sReturnCity.Replace("IDAHO, FALLS", "IDAHO FALLS")
                 sReturnCity = sReturnCity.Replace("DUCTH HARBOR AK", "DUCTH HARBOR, AK")
                 sReturnCity = sReturnCity.Replace("OMAHA NE", "OMAHA, NE")
                 sReturnCity = sReturnCity.Replace("O,AHA NE", "OMAHA, NE")

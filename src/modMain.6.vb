@@ -106,6 +106,7 @@ Partial Module modMain
         Else
             dataAdapter1.SelectCommand = cmd1source
             dataAdapter1.SelectCommand.CommandTimeout = 0
+            dtSource.Clear()
             dataAdapter1.Fill(dtSource)
 
             sourceCount = dtSource.Rows.Count
@@ -463,6 +464,7 @@ Partial Module modMain
         sourceTable = instrumentsTable  'This can be instruments table , mass repsonse source table , tract pool table 
 
         cmd1source.Connection = conSrc
+        marriageSourceConnection = conSrc
 
         cmd1.Connection = sqlDestConnection
 

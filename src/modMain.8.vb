@@ -133,6 +133,7 @@ Partial Module modMain
 
             'Create an Odbc Command so we can execute the DB query
             Dim odbcCommand As New OdbcCommand
+            odbcCommand.Connection = marriageSourceConnection
 
             'Create a DataTable to hold the results we get back
             Dim dtTable As New DataTable

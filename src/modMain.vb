@@ -69,6 +69,10 @@ Partial Module modMain
     Public marriageLicensesTable As String = ""
     Public marriageBrideTable As String = ""
     Public marriageGroomTable As String = ""
+    ''' <summary>
+    ''' The source connection of the running marriage conversion; the bride and groom tables are read through it.
+    ''' </summary>
+    Public marriageSourceConnection As Object
     Public birthTable As String = "BirthRecords"
     Public deathTable As String = "DeathRecords"
     Public brandsTable As String = ""
@@ -661,10 +665,10 @@ Partial Module modMain
         'main tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_main_tab'"
         cmdDest.CommandText = sql
-        ' ExecuteScalar returns Nothing when no Options row has this key, so .ToString throws
-        ' there. A row whose OptionValue is NULL returns DBNull, which turns into an empty string
-        ' and leaves the flag False.
-        temp = cmdDest.ExecuteScalar.ToString
+        ' ExecuteScalar returns Nothing when no Options row has this key, and DBNull when its
+        ' OptionValue is NULL; Convert.ToString turns both into an empty string, which leaves the
+        ' flag False.
+        temp = Convert.ToString(cmdDest.ExecuteScalar)
         ' The match is case-insensitive and accepts only "yes" or "true"; any other text,
         ' including an empty value, gives False.
         showDefault = String.Equals(temp, "yes", StringComparison.OrdinalIgnoreCase) OrElse _
@@ -675,37 +679,37 @@ Partial Module modMain
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_fees_tab'"
         cmdDest.CommandText = sql
         ' Each tab takes the same "yes"/"true" test as the main tab.
-        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
+        showDefault = IsShownOption(Convert.ToString(cmdDest.ExecuteScalar))
         tabDefaults.ShowFees = showDefault
 
         'relating tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_relating_tab'"
         cmdDest.CommandText = sql
-        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
+        showDefault = IsShownOption(Convert.ToString(cmdDest.ExecuteScalar))
         tabDefaults.ShowRelating = showDefault
 
         'legals tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_legals_tab'"
         cmdDest.CommandText = sql
-        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
+        showDefault = IsShownOption(Convert.ToString(cmdDest.ExecuteScalar))
         tabDefaults.ShowLegals = showDefault
 
         'extended tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_ext_tab'"
         cmdDest.CommandText = sql
-        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
+        showDefault = IsShownOption(Convert.ToString(cmdDest.ExecuteScalar))
         tabDefaults.ShowExtendedFields = showDefault
 
         'assessor tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_assessor_tab'"
         cmdDest.CommandText = sql
-        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
+        showDefault = IsShownOption(Convert.ToString(cmdDest.ExecuteScalar))
         tabDefaults.ShowAssessorNumber = showDefault
 
         'collateral tab
         sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'default_collateral_tab'"
         cmdDest.CommandText = sql
-        showDefault = IsShownOption(cmdDest.ExecuteScalar.ToString)
+        showDefault = IsShownOption(Convert.ToString(cmdDest.ExecuteScalar))
         tabDefaults.ShowCollaterals = showDefault
 
         Return tabDefaults

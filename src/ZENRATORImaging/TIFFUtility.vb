@@ -76,7 +76,7 @@ Public Class TIFFUtility
 
     ''' <summary>
     ''' Same split as above, but pages are named "&lt;docNumber&gt;_0001.tif" with an underscore,
-    ''' and no annotation handler is run.
+    ''' numbered from startPage, and no annotation handler is run.
     ''' </summary>
     Public Sub SplitMultiPageTiff(ByVal multiPageFile As String, docNumber As String, startPage As Integer, ByVal destinationPath As String)
         Dim img As Bitmap = Nothing
@@ -115,8 +115,8 @@ Public Class TIFFUtility
                 frameCount = img.GetFrameCount(FrameDimension.Page)
 
                 For currentPage = 1 To frameCount
-                    ' Example: docNumber "2001B12-0034", page 3 gives "2001B12-0034_0003.tif".
-                    newFile = docNumber & "_" & currentPage.ToString().PadLeft(4, "0"c) & ".tif"
+                    ' Example: docNumber "2001B12-0034", startPage 1, page 3 gives "2001B12-0034_0003.tif".
+                    newFile = docNumber & "_" & (startPage + currentPage - 1).ToString().PadLeft(4, "0"c) & ".tif"
 
                     ' Save the current page frame
                     img.SelectActiveFrame(FrameDimension.Page, currentPage - 1)

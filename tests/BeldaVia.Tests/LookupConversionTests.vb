@@ -9,7 +9,7 @@ Public Class LookupConversionTests
         Return db.Rows("SELECT Type, ConversionSection, Comment FROM ConversionLog ORDER BY ConversionLogID").Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray
     End Function
 
-    ''' <summary>ProcessInstruments composes codes, falls back to the code for a blank name, cuts a long code and takes tab flags from Options.</summary>
+    ''' <summary>ProcessInstruments composes codes, falls back to the code for a blank name, cuts a long code and takes tab flags from Options (a missing option reads as not shown).</summary>
     <Fact>
     Public Sub ProcessInstrumentsStoresRowsWithTabDefaults()
         Using db As New TestDatabase, cmd As New SqlCommand With {.Connection = db.Connection}
@@ -21,6 +21,8 @@ Public Class LookupConversionTests
             Assert.True(CBool(rows(0)("ShowFeeTab")))
             Assert.False(CBool(rows(0)("ShowExtendedTab")))
             Assert.Equal({"Invalid_Length|Instruments|Code of instrument LONG is longer than 30 characters and was cut"}, Logs(db))
+            db.Scalar("DELETE FROM Options WHERE OptionKey = 'default_fees_tab'")
+            Assert.False(DirectCast(TestDatabase.RunPrivate("_getTabDefaults", cmd), BeldaVia.Modules.InstrumentTabDefaults).ShowFees)
         End Using
     End Sub
 

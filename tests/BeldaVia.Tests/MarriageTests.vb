@@ -104,7 +104,32 @@ Public Class MarriageTests
                     End Using
 
                     Assert.Equal("Conversion finished", frm.lblStatus.Text)
+                    Assert.Equal("RecordDate", BeldaVia.modMain.deathRecDateField)
                     Assert.Equal(1, CInt(db.Scalar("SELECT COUNT(*) FROM MarriageLicenses l JOIN Documents d ON d.DocID = l.DocID WHERE l.LicenseNumber = 'M-9' AND d.DocNumber = 'M-9'")))
+                End Using
+            End Sub)
+    End Sub
+
+    ''' <summary>With bride and groom tables set, the parties of a license come from those tables, read through the run's source connection.</summary>
+    <Fact>
+    Public Sub ReadsPartiesFromBrideAndGroomTables()
+        KeepingFields(
+            Sub()
+                Using db As New TestDatabase
+                    Dim sDir As String = ServeLicenses("101,6/1/2001,6/3/2001,CIVIL,,,,,,,,,,,")
+                    File.WriteAllText(Path.Combine(sDir, "Brides.TXT"), "docnumber,party1first,party1middle,party1last" & vbLf & "101,JANE,,DOE" & vbLf & "102,ANN,,LEE" & vbLf)
+                    File.WriteAllText(Path.Combine(sDir, "Grooms.TXT"), "docnumber,party1first,party1middle,party1last" & vbLf & "101,JOHN,,SMITH" & vbLf)
+                    TestDatabase.ServeTextFolder(sDir)
+                    TestDatabase.Form.radTxt.Checked = True
+                    TestDatabase.Form.radAddDocs.Checked = True
+                    TestDatabase.Form.SetODBCVariables()
+                    BeldaVia.modMain.marriageBrideTable = "Brides.TXT"
+                    BeldaVia.modMain.marriageGroomTable = "Grooms.TXT"
+                    Using con As New OdbcConnection(String.Format(TEXT_DRIVER, sDir))
+                        con.Open()
+                        BeldaVia.modMain.ConvertMarriageLicenses(con, db.Connection)
+                    End Using
+                    Assert.Equal({"0 JANE  DOE", "1 JOHN  SMITH"}, Parties(db, "101"))
                 End Using
             End Sub)
     End Sub

@@ -27,7 +27,7 @@ Public Class TiffUtilityTests
         End Using
     End Sub
 
-    ''' <summary>Both SplitMultiPageTiff overloads write one file per page; the handler runs once per page.</summary>
+    ''' <summary>Both SplitMultiPageTiff overloads write one file per page (the second numbered from its start page); the handler runs once per page.</summary>
     <Fact>
     Public Sub SplitsEveryPageWithBothOverloads()
         Dim sDir As String = NewFolder()
@@ -37,8 +37,9 @@ Public Class TiffUtilityTests
         Dim tiff As New TIFFUtility
         tiff.SplitMultiPageTiff(sFile, "A12", sDir, Sub(ByRef b As Bitmap, d As String, p As Integer) aCalls.Add(p))
         tiff.SplitMultiPageTiff(sFile, "B7", 1, sDir)
+        tiff.SplitMultiPageTiff(sFile, "B7", 4, sDir)
         Assert.Equal({1, 2, 3}, aCalls)
-        Assert.Equal({"A12-0001.tif", "A12-0002.tif", "A12-0003.tif", "B7_0001.tif", "B7_0002.tif", "B7_0003.tif", "multi.tif"}, Pages(sDir))
+        Assert.Equal({"A12-0001.tif", "A12-0002.tif", "A12-0003.tif", "B7_0001.tif", "B7_0002.tif", "B7_0003.tif", "B7_0004.tif", "B7_0005.tif", "B7_0006.tif", "multi.tif"}, Pages(sDir))
         Directory.Delete(sDir, True)
     End Sub
 
