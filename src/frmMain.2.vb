@@ -58,14 +58,17 @@ Partial Public Class frmMain
         sqlCon.Open()
 
         Me.Cursor = Cursors.WaitCursor
+        Try
 
-        GlobalMethods.DoDocCountsReport(sqlCon, logFile)
+            GlobalMethods.DoDocCountsReport(sqlCon, logFile)
 
-        Me.Cursor = Cursors.Default
+        Finally
+            Me.Cursor = Cursors.Default
 
 
-        sqlCon.Close()
-        sqlCon.Dispose()
+            sqlCon.Close()
+            sqlCon.Dispose()
+        End Try
     End Sub
 
     Sub CreateMarriageLicenseReport()
@@ -79,13 +82,16 @@ Partial Public Class frmMain
         sqlCon.Open()
 
         Me.Cursor = Cursors.WaitCursor
+        Try
 
-        GlobalMethods.DoMarriageLicenseBalanceReport(sqlCon, logFile)
+            GlobalMethods.DoMarriageLicenseBalanceReport(sqlCon, logFile)
 
-        Me.Cursor = Cursors.Default
+        Finally
+            Me.Cursor = Cursors.Default
 
-        sqlCon.Close()
-        sqlCon.Dispose()
+            sqlCon.Close()
+            sqlCon.Dispose()
+        End Try
     End Sub
 
     Sub CreateTitlesReport()
@@ -99,13 +105,16 @@ Partial Public Class frmMain
         sqlCon.Open()
 
         Me.Cursor = Cursors.WaitCursor
+        Try
 
-        GlobalMethods.DoTitlesBalancingReport(sqlCon, logFile)
+            GlobalMethods.DoTitlesBalancingReport(sqlCon, logFile)
 
-        Me.Cursor = Cursors.Default
+        Finally
+            Me.Cursor = Cursors.Default
 
-        sqlCon.Close()
-        sqlCon.Dispose()
+            sqlCon.Close()
+            sqlCon.Dispose()
+        End Try
     End Sub
 
     Sub CreateConversionReport()
@@ -119,16 +128,19 @@ Partial Public Class frmMain
         sqlCon.Open()
 
         Me.Cursor = Cursors.WaitCursor
+        Try
 
 
-        Dim S As New Status(0)
-        GlobalMethods.DoConversionReport(sqlCon, logFile, S)
+            Dim S As New Status(0)
+            GlobalMethods.DoConversionReport(sqlCon, logFile, S)
 
-        Me.Cursor = Cursors.Default
+        Finally
+            Me.Cursor = Cursors.Default
 
 
-        sqlCon.Close()
-        sqlCon.Dispose()
+            sqlCon.Close()
+            sqlCon.Dispose()
+        End Try
     End Sub
 
     Sub FindDocsWithoutImages()
@@ -145,14 +157,17 @@ Partial Public Class frmMain
         ConversionStorage.DataController.CreateConnectionString(destServer, destDB)
 
         Me.Cursor = Cursors.WaitCursor
-        Dim S As New Status(0)
+        Try
+            Dim S As New Status(0)
 
-        GlobalMethods.FindDocumentsWithoutImages(sqlCon, S)
+            GlobalMethods.FindDocumentsWithoutImages(sqlCon, S)
 
-        Me.Cursor = Cursors.Default
+        Finally
+            Me.Cursor = Cursors.Default
 
-        sqlCon.Close()
-        sqlCon.Dispose()
+            sqlCon.Close()
+            sqlCon.Dispose()
+        End Try
 
     End Sub
 

@@ -53,23 +53,26 @@ Public Class TIFFUtility
             End Try
 
             If Not img Is Nothing Then
-                frameCount = img.GetFrameCount(FrameDimension.Page)
+                Try
+                    frameCount = img.GetFrameCount(FrameDimension.Page)
 
-                For currentPage = 1 To frameCount
-                    ' Example: docNumber "A12", page 7 gives "A12-0007.tif". PadLeft only pads, so
-                    ' a page number of 10000 or more keeps all its digits.
-                    newFile = docNumber & "-" & currentPage.ToString().PadLeft(4, "0"c) & ".tif"
+                    For currentPage = 1 To frameCount
+                        ' Example: docNumber "A12", page 7 gives "A12-0007.tif". PadLeft only pads, so
+                        ' a page number of 10000 or more keeps all its digits.
+                        newFile = docNumber & "-" & currentPage.ToString().PadLeft(4, "0"c) & ".tif"
 
-                    ' Save the current page frame
-                    img.SelectActiveFrame(FrameDimension.Page, currentPage - 1)
+                        ' Save the current page frame
+                        img.SelectActiveFrame(FrameDimension.Page, currentPage - 1)
 
-                    ' image is ByRef, so a handler that assigns a new bitmap replaces img for this
-                    ' save and for every later page.
-                    If annHandler IsNot Nothing Then annHandler(img, docNumber, currentPage)
+                        ' image is ByRef, so a handler that assigns a new bitmap replaces img for this
+                        ' save and for every later page.
+                        If annHandler IsNot Nothing Then annHandler(img, docNumber, currentPage)
 
-                    img.Save(destinationPath & newFile, TiffEncoderInfo, encoderParams)
-                Next currentPage
-                img.Dispose()
+                        img.Save(destinationPath & newFile, TiffEncoderInfo, encoderParams)
+                    Next currentPage
+                Finally
+                    img.Dispose()
+                End Try
             End If
         End If
     End Sub
@@ -112,18 +115,21 @@ Public Class TIFFUtility
 
 
             If Not img Is Nothing Then
-                frameCount = img.GetFrameCount(FrameDimension.Page)
+                Try
+                    frameCount = img.GetFrameCount(FrameDimension.Page)
 
-                For currentPage = 1 To frameCount
-                    ' Example: docNumber "2001B12-0034", startPage 1, page 3 gives "2001B12-0034_0003.tif".
-                    newFile = docNumber & "_" & (startPage + currentPage - 1).ToString().PadLeft(4, "0"c) & ".tif"
+                    For currentPage = 1 To frameCount
+                        ' Example: docNumber "2001B12-0034", startPage 1, page 3 gives "2001B12-0034_0003.tif".
+                        newFile = docNumber & "_" & (startPage + currentPage - 1).ToString().PadLeft(4, "0"c) & ".tif"
 
-                    ' Save the current page frame
-                    img.SelectActiveFrame(FrameDimension.Page, currentPage - 1)
+                        ' Save the current page frame
+                        img.SelectActiveFrame(FrameDimension.Page, currentPage - 1)
 
-                    img.Save(destinationPath & newFile, TiffEncoderInfo, encoderParams)
-                Next currentPage
-                img.Dispose()
+                        img.Save(destinationPath & newFile, TiffEncoderInfo, encoderParams)
+                    Next currentPage
+                Finally
+                    img.Dispose()
+                End Try
             End If
         End If
     End Sub
