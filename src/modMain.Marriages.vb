@@ -1,4 +1,5 @@
 Imports System.Data.Odbc
+Imports System.Data.OleDb
 Imports System.Data.SqlClient
 Imports ConversionStorage
 Imports ConversionStorage.DataController
@@ -9,7 +10,96 @@ Imports ConversionReview.Parties
 Imports System.Reflection
 
 Partial Module modMain
+    Public Sub ConvertMarriageLicenses(conSrc As Object, sqlDestConnection As SqlConnection)
+        Dim dtSource As New DataTable
+        Dim cmd1 As SqlCommand = New SqlCommand
+        Dim cmd1source As Object
 
+        Dim dataAdapter1 As Object
+        Dim sourceTable As String = String.Empty
+
+        Dim s As String
+        Dim logEntries As New List(Of ConversionLog)
+
+
+        ' The radio choice must match conSrc: OleDb when checked, ODBC otherwise. The same check
+        ' picks the reader type below.
+        If frmMain.radDb.Checked Then
+            cmd1source = New OleDbCommand
+            dataAdapter1 = New OleDbDataAdapter
+        Else
+            cmd1source = New OdbcCommand
+            dataAdapter1 = New OdbcDataAdapter
+        End If
+
+        sourceTable = instrumentsTable  'This can be instruments table , mass repsonse source table , tract pool table 
+
+        cmd1source.Connection = conSrc
+        marriageSourceConnection = conSrc
+
+        cmd1.Connection = sqlDestConnection
+
+        s = "SELECT * FROM " & marriageLicensesTable
+
+        cmd1source.CommandText = s
+
+        dataAdapter1.SelectCommand = cmd1source
+        ' The table only gives the row total; the reader below reruns the query.
+        dataAdapter1.Fill(dtSource)
+
+        Dim sourceCount As Integer = dtSource.Rows.Count
+
+        Dim statusForm As Status = New Status(sourceCount)
+
+        If frmMain.radDb.Checked Then
+            Dim dataReader1 As OleDbDataReader = cmd1source.executeReader
+            While dataReader1.Read And Not frmMain.CheckBoxCancel.Checked
+
+                statusForm.incrementCount()
+
+                ' The same logEntries list is passed for every row, so one list instance serves
+                ' the whole run.
+                ProcessMarriageLicense(dataReader1, sqlDestConnection, statusForm, logEntries)
+            End While
+
+            dataReader1.Close()
+        Else
+
+            Dim dataReader1 As OdbcDataReader = cmd1source.executeReader
+            While dataReader1.Read And Not frmMain.CheckBoxCancel.Checked
+
+                statusForm.incrementCount()
+
+                ProcessMarriageLicense(dataReader1, sqlDestConnection, statusForm, logEntries)
+            End While
+
+            dataReader1.Close()
+        End If
+
+        cmd1source.Dispose()
+        cmd1.Dispose()
+    End Sub
+
+#Region "Person"
+
+#Region "Marriage Parties"
+
+    ''' <summary>
+    ''' Bride, groom and witness steps share one reader, connection and logsList, so all three
+    ''' parties' problems land in one list.
+    ''' </summary>
+    Public Sub ProcessMarriagePartiesFromMainData(dataReader As Object, sqlDestConnection As SqlClient.SqlConnection, iDocID As Integer, docNumToLog As String, logTemplate As ConversionStorage.Domain.ConversionLog, logsList As List(Of ConversionStorage.Domain.ConversionLog), licenseId As Integer?, dataMode As String)
+        ' Nothing here catches exceptions, so a failure in the bride step skips the groom and
+        ' witness steps.
+        processBridePartyOneData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
+        processGroomPartyTwoData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
+
+        processWitnessData(dataReader, sqlDestConnection, iDocID, docNumToLog, logTemplate, logsList, licenseId, dataMode)
+    End Sub
+
+#End Region
+
+#End Region
 
     ''' <summary>
     ''' Converts the two witnesses and the officiant of one licence into witness rows. Each one is
