@@ -38,7 +38,7 @@ Public Class FormTests
         Return Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "bv" & Guid.NewGuid.ToString("N"))).FullName
     End Function
 
-    ''' <summary>Job 1/3: a new main window has every declared control placed, presets the provider and mode, shows the version; both Exit items close it.</summary>
+    ''' <summary>A new main window has every declared control placed, presets the provider and mode, shows the version; both Exit items close it.</summary>
     <Fact>
     Public Sub StartLaysOutEveryControlAndExitCloses()
         For Each miExit As Func(Of frmMain, ToolStripMenuItem) In {Function(f As frmMain) f.ExitToolStripMenuItem, Function(f As frmMain) f.ExitToolStripMenuItem1}
@@ -64,7 +64,7 @@ Public Class FormTests
         Next
     End Sub
 
-    ''' <summary>Job 2: boxes saved from either File menu come back on the next start.</summary>
+    ''' <summary>Boxes saved from either File menu come back on the next start.</summary>
     <Fact>
     Public Sub SavedSettingsComeBackOnNextStart()
         Dim frm As New frmMain
@@ -84,7 +84,7 @@ Public Class FormTests
         frm.Dispose()
     End Sub
 
-    ''' <summary>Job 4: both Connections menus report a reachable database and name an unreachable one.</summary>
+    ''' <summary>Both Connections menus report a reachable database and name an unreachable one.</summary>
     <Fact>
     Public Sub CheckConnectionsReportResult()
         Using db As New TestDatabase
@@ -102,7 +102,7 @@ Public Class FormTests
         End Using
     End Sub
 
-    ''' <summary>Job 5: Refresh connection lists the destination's departments and instruments, and nothing without a database name.</summary>
+    ''' <summary>Refresh connection lists the destination's departments and instruments, and nothing without a database name.</summary>
     <Fact>
     Public Sub RefreshListsDepartmentsAndInstruments()
         Using db As New TestDatabase
@@ -123,7 +123,7 @@ Public Class FormTests
         End Using
     End Sub
 
-    ''' <summary>Job 6: each Browse button puts the folder or file chosen in its dialog into its box.</summary>
+    ''' <summary>Each Browse button puts the folder or file chosen in its dialog into its box.</summary>
     <Fact>
     Public Sub BrowseButtonsFillTheirBoxes()
         Dim frm As frmMain = TestDatabase.Form
@@ -140,7 +140,7 @@ Public Class FormTests
         Next
     End Sub
 
-    ''' <summary>Job 8: in database mode Convert logs the OLE DB failure to the log file, says so and runs no area.</summary>
+    ''' <summary>In database mode Convert logs the OLE DB failure to the log file, says so and runs no area.</summary>
     <Fact>
     Public Sub ConvertFromDatabaseReportsOleDbFailure()
         Dim aFields As Reflection.FieldInfo() = GetType(modMain).GetFields(Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).Where(Function(f) Not f.IsLiteral AndAlso Not f.IsInitOnly).ToArray
@@ -173,7 +173,7 @@ Public Class FormTests
         End Try
     End Sub
 
-    ''' <summary>Job 11: View truncate command writes the script to the log folder (a blank folder is refused); Do truncate empties the converted tables.</summary>
+    ''' <summary>View truncate command writes the script to the log folder (a blank folder is refused); Do truncate empties the converted tables.</summary>
     <Fact>
     Public Sub TruncateWritesScriptAndEmptiesTables()
         Using db As New TestDatabase

@@ -36,7 +36,7 @@ Public Class ReportTests
         Assert.True(lines.Any(Function(s) Regex.IsMatch(s.Trim, sPattern)), sPattern & " in" & vbLf & String.Join(vbLf, lines))
     End Sub
 
-    ''' <summary>Job 9: each Reports item writes its figures to its file in the log folder, replacing an earlier file.</summary>
+    ''' <summary>Each Reports item writes its figures to its file in the log folder, replacing an earlier file.</summary>
     <Fact>
     Public Sub ReportsWriteTheirFigures()
         Using db As New TestDatabase
@@ -77,7 +77,7 @@ Public Class ReportTests
         End Using
     End Sub
 
-    ''' <summary>Job 9: Docs without images records exactly the documents that have no image, replacing an earlier search.</summary>
+    ''' <summary>Docs without images records exactly the documents that have no image, replacing an earlier search.</summary>
     <Fact>
     Public Sub DocsWithoutImagesRecorded()
         Using db As New TestDatabase
@@ -88,7 +88,7 @@ Public Class ReportTests
         End Using
     End Sub
 
-    ''' <summary>Job 10: both View conversion log entries show frmLog listing the log rows (by names, or through the shared connection).</summary>
+    ''' <summary>Both View conversion log entries show frmLog listing the log rows (by names, or through the shared connection).</summary>
     <Fact>
     Public Sub ViewConversionLogListsRows()
         Using db As New TestDatabase
