@@ -133,8 +133,7 @@ Partial Module modMain
                             End If
                             dtRecDate = ParseDateTime(sFullRecDate, "RecDate", logsList, log, "").Value
                         Else
-                            Dim sInvalidTime As String = nTime.ToString
-                            logsList.Add(ConversionLogWriter.CreateLogEntry(log, "Invalid Rec Time", Nothing, sRecDate, sInvalidTime, EventType.Invalid_Time))
+                            logsList.Add(ConversionLogWriter.CreateLogEntry(log, "Invalid Rec Time", Nothing, sRecDate, nTime.ToString, EventType.Invalid_Time))
                             dtRecDate = ParseDateTime(sRecDate, "Rec Date", logsList, log, "").Value
                         End If
                     Catch ex As Exception
@@ -293,8 +292,6 @@ Partial Module modMain
             validator.setCustomerID(GetDataField(dataReader, docCustomerIdField), sqlDestConnection, logsList, log)
 
             Dim sCustomerID As String = GetDataField(dataReader, docCustomerIdField)
-            Dim sCustReturnTo = validator.sReturnTo
-            Dim sCustReturnAdd1 = validator.sReturnAdd1
 
             ' The customer map is searched only for numeric ids. SingleOrDefault throws if two map
             ' entries share the same Item1, and the outer Catch then logs the exception and skips
@@ -391,9 +388,7 @@ Partial Module modMain
                 ' fees are written, and the logs below are stamped with docID 0.
                 If InsertDocRecord(sqlDestConnection, doc) > 0 Then
                     docID = GetNewRecordID(sqlDestConnection, "Documents")
-                    Dim sLinkField As String = GetDataField(dataReader, sDocLinkKeyField)
-
-                    Dim conversionKey = New ConversionKey() With {.DocID = docID, .DocumentID = sLinkField, .Department = String.Empty, .AttachmentID = String.Empty}
+                    Dim conversionKey = New ConversionKey() With {.DocID = docID, .DocumentID = GetDataField(dataReader, sDocLinkKeyField), .Department = String.Empty, .AttachmentID = String.Empty}
                     ConversionKeyProvider.StoreConversionKey(conversionKey)
 
                     Dim docInst = validator.ValidateDocInstrument(docID)

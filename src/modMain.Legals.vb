@@ -14,8 +14,8 @@ Partial Module modMain
     ''' ProcessSubDivLegalRecords until the rows run out or the cancel box is checked.
     ''' </summary>
     Public Sub ConvertSubDivisionLegals(conSrc As Object, sqlDestConnection As SqlConnection)
-        Dim srcDB As New DataTable
-        Dim txnMain As New SqlCommand
+        Dim sourceDT As New DataTable
+        Dim cmdDest As New SqlCommand
         Dim sqlCount As Object
         Dim sqlSource As Object
         Dim adapter As Object
@@ -32,7 +32,7 @@ Partial Module modMain
         sqlSource.Connection = conSrc
         sqlCount.Connection = conSrc
 
-        txnMain.Connection = sqlDestConnection
+        cmdDest.Connection = sqlDestConnection
         strSQL = "SELECT * FROM " & selectTable & " ORDER BY DOC_NUMB"
         sqlSource.CommandText = strSQL
 
@@ -45,8 +45,8 @@ Partial Module modMain
         Else
             adapter.SelectCommand = sqlSource
             adapter.SelectCommand.CommandTimeout = 0
-            adapter.Fill(srcDB)
-            maxRecords = srcDB.Rows.Count
+            adapter.Fill(sourceDT)
+            maxRecords = sourceDT.Rows.Count
         End If
         thisStatus = New Status(maxRecords)
 
@@ -59,7 +59,7 @@ Partial Module modMain
         Loop
         thisData.Close()
         sqlSource.Dispose()
-        txnMain.Dispose()
+        cmdDest.Dispose()
 
     End Sub
 
@@ -117,27 +117,27 @@ Partial Module modMain
                 ' five legals. When both lots are 0, this still runs once and stores a legal with
                 ' no lot.
                 For lot As Integer = lowLot To highLot
-                    Dim thisValidate As New LegalsValidator
-                    thisValidate.setDocID(docID)
-                    thisValidate.setSubdivisionID(GlobalMethods.GetSubIDByCode(sqlDestConnection, GlobalMethods.GetDataField(dataReader, legalSubdivisionField)))
-                    thisValidate.setBlock(GlobalMethods.GetDataField(dataReader, legalBlockField), thisLogDetail, thisLogHdr)
+                    Dim validator As New LegalsValidator
+                    validator.setDocID(docID)
+                    validator.setSubdivisionID(GlobalMethods.GetSubIDByCode(sqlDestConnection, GlobalMethods.GetDataField(dataReader, legalSubdivisionField)))
+                    validator.setBlock(GlobalMethods.GetDataField(dataReader, legalBlockField), thisLogDetail, thisLogHdr)
 
                     If lot > 0 Then
-                        thisValidate.setLot(lot.ToString, thisLogDetail, thisLogHdr)
+                        validator.setLot(lot.ToString, thisLogDetail, thisLogHdr)
                     End If
                     Dim lotSub As String = GlobalMethods.GetDataField(dataReader, legalLotSubField)
                     If Not String.IsNullOrWhiteSpace(lotSub) Then
-                        thisValidate.setNotes("LotSub: " & lotSub)
+                        validator.setNotes("LotSub: " & lotSub)
                     End If
-                    thisValidate.setNotes(GlobalMethods.GetDataField(dataReader, legalSubDescField))
+                    validator.setNotes(GlobalMethods.GetDataField(dataReader, legalSubDescField))
 
                     ' This is read inside the loop, so each expanded lot asks for the current
                     ' highest sort for the document and adds 1.
                     Dim legalSort = GlobalMethods.getLegalSort(sqlDestConnection, docID)
-                    thisValidate.setLegalSort(legalSort + 1)
+                    validator.setLegalSort(legalSort + 1)
 
                     'Store the values
-                    Dim thisLegal = thisValidate.Validate()
+                    Dim thisLegal = validator.Validate()
                     legals.StoreLegal(thisLegal)
                 Next
             End If
@@ -164,8 +164,8 @@ Partial Module modMain
     ''' ProcessTownshipLegalRecords.
     ''' </summary>
     Public Sub ConvertTownshipLegals(conSrc As Object, sqlDestConnection As SqlConnection)
-        Dim srcDB As New DataTable
-        Dim txnMain As New SqlCommand
+        Dim sourceDT As New DataTable
+        Dim cmdDest As New SqlCommand
         Dim sqlCount As Object
         Dim sqlSource As Object
         Dim adapter As Object
@@ -182,7 +182,7 @@ Partial Module modMain
         sqlSource.Connection = conSrc
         sqlCount.Connection = conSrc
 
-        txnMain.Connection = sqlDestConnection
+        cmdDest.Connection = sqlDestConnection
         strSQL = "SELECT * FROM " & selectTable & " ORDER BY DOC_NUMB"
         sqlSource.CommandText = strSQL
 
@@ -192,8 +192,8 @@ Partial Module modMain
         Else
             adapter.SelectCommand = sqlSource
             adapter.SelectCommand.CommandTimeout = 0
-            adapter.Fill(srcDB)
-            maxRecords = srcDB.Rows.Count
+            adapter.Fill(sourceDT)
+            maxRecords = sourceDT.Rows.Count
         End If
         thisStatus = New Status(maxRecords)
 
@@ -204,7 +204,7 @@ Partial Module modMain
         Loop
         thisData.Close()
         sqlSource.Dispose()
-        txnMain.Dispose()
+        cmdDest.Dispose()
 
     End Sub
 
@@ -246,30 +246,30 @@ Partial Module modMain
                 legal.setDocID(docID)
 
                 Dim textBuffer As String
-                Dim act As String
+                Dim direction As String
 
                 '------------------------------------------------------------------------
                 ' get township
                 '------------------------------------------------------------------------
                 textBuffer = GetDataField(dataReader, legalTownshipField)
-                act = GetDataField(dataReader, legalTownshipDirField)
+                direction = GetDataField(dataReader, legalTownshipDirField)
 
                 If Not String.IsNullOrWhiteSpace(textBuffer) Then
                     legalWasAdded = True
                     ' The direction is appended directly to the number, so township "12" and
                     ' direction "N" give "12N".
-                    legal.setTwp(textBuffer & act, conversionLogs, conversionLog)
+                    legal.setTwp(textBuffer & direction, conversionLogs, conversionLog)
                 End If
 
                 '------------------------------------------------------------------------
                 ' build range
                 '------------------------------------------------------------------------
                 textBuffer = GetDataField(dataReader, legalRangeField)
-                act = GetDataField(dataReader, legalRangeDirField)
+                direction = GetDataField(dataReader, legalRangeDirField)
 
                 If Not String.IsNullOrWhiteSpace(textBuffer) Then
                     legalWasAdded = True
-                    legal.setRange(textBuffer & act, conversionLogs, conversionLog)
+                    legal.setRange(textBuffer & direction, conversionLogs, conversionLog)
                 End If
 
                 '------------------------------------------------------------------------
@@ -308,14 +308,14 @@ Partial Module modMain
                 Dim currentOrder As Integer = getLegalSort(sqlDestConnection, docID)
                 legal.setLegalSort(currentOrder + 1)
 
-                Dim textBuffer1 As String = GetDataField(dataReader, legalQuarterSectionField)
-                Dim textBuffer2 As String = GetDataField(dataReader, legalSixteenSectionField)
-                Dim textBuffer3 As String = GetDataField(dataReader, legalSixtyForthSectionField)
+                Dim quarterSection As String = GetDataField(dataReader, legalQuarterSectionField)
+                Dim sixteenthSection As String = GetDataField(dataReader, legalSixteenSectionField)
+                Dim sixtyFourthSection As String = GetDataField(dataReader, legalSixtyForthSectionField)
 
                 ' The pieces are joined smallest first with no separator: sixty-fourth, then
                 ' sixteenth, then quarter. For example, quarter "NW", sixteenth "SE" and
                 ' sixty-fourth "NE" give "NESENW". Trim removes spaces only at the two ends.
-                Dim legalText As String = (textBuffer3 & textBuffer2 & textBuffer1).Trim()
+                Dim legalText As String = (sixtyFourthSection & sixteenthSection & quarterSection).Trim()
 
                 If Not String.IsNullOrWhiteSpace(legalText) Then
                     legalWasAdded = True
@@ -345,8 +345,8 @@ Partial Module modMain
 
     Public Sub ConvertPropertyLegals(ByVal conSrc As Object, ByVal sqlDestConnection As SqlClient.SqlConnection)
         Dim dt As New DataTable
-        Dim da As New SqlClient.SqlCommand
-        Dim dt_command As Object
+        Dim cmdDest As New SqlClient.SqlCommand
+        Dim sqlCount As Object
         Dim SelectCommand As Object
         Dim SelectAdapter As Object
         Dim strCountSQL As String
@@ -354,13 +354,13 @@ Partial Module modMain
         Dim strSQL As String
         Dim rowCount As Integer = 0
         SelectCommand = New OleDb.OleDbCommand
-        dt_command = New OleDb.OleDbCommand
+        sqlCount = New OleDb.OleDbCommand
         SelectAdapter = New OleDb.OleDbDataAdapter
 
         propertyLegalTable = legalPropertyTable
         SelectCommand.Connection = conSrc
-        dt_command.Connection = conSrc
-        da.Connection = sqlDestConnection
+        sqlCount.Connection = conSrc
+        cmdDest.Connection = sqlDestConnection
 
         ' Ordering by DOC_NUMB keeps all rows for one document together. Within a document, legals
         ' are numbered in the order the rows are read.
@@ -372,9 +372,9 @@ Partial Module modMain
         ' then read a second time through the reader below.
         If ApplicationDeployment.IsNetworkDeployed Or Not frmMain.chkDataTable.Checked Then
             strCountSQL = "SELECT COUNT(*) FROM " & propertyLegalTable
-            dt_command.CommandText = strCountSQL
+            sqlCount.CommandText = strCountSQL
             ' Appending "" before Val makes a Nothing result count as 0 rather than throw.
-            rowCount = CInt(Val(dt_command.ExecuteScalar & ""))
+            rowCount = CInt(Val(sqlCount.ExecuteScalar & ""))
         Else
             SelectAdapter.SelectCommand = SelectCommand
             ' A timeout of 0 lets the fill run without limit, since the whole table is loaded at
@@ -399,7 +399,7 @@ Partial Module modMain
 
         dataReader.Close()
         SelectCommand.Dispose()
-        da.Dispose()
+        cmdDest.Dispose()
     End Sub
 
     ''' <summary>
@@ -438,20 +438,20 @@ Partial Module modMain
                 ' Only text before the first space is kept, and only when that space is at index 2
                 ' or later. For example, "123-45 LOT 6" becomes "123-45", while "A 123" is kept
                 ' whole because its space is at index 1.
-                Dim citePos As Integer = indexLine.IndexOf(Chr(32))
-                If (citePos > 1) Then
-                    indexLine = indexLine.Substring(0, citePos).Trim()
+                Dim spacePos As Integer = indexLine.IndexOf(" "c)
+                If (spacePos > 1) Then
+                    indexLine = indexLine.Substring(0, spacePos).Trim()
                 End If
                 ' The value is checked against 30 characters after it is cut at the space, so only
                 ' the kept part counts toward the limit.
                 indexLine = CheckStringForLengthError(indexLine, "AssessorNumber", 30, conversionLogs, conversionLog)
                 ' Every row with a found document inserts one assessor number. This code does not
                 ' check for an existing row, so repeated source rows give repeated entries.
-                Dim sql2 = String.Format("INSERT INTO AssessorNumbers ([DocID], [AssessorNumber], [FromReceipt]) Values ({0}, @AssessorNumber, 0)",
+                Dim sql = String.Format("INSERT INTO AssessorNumbers ([DocID], [AssessorNumber], [FromReceipt]) Values ({0}, @AssessorNumber, 0)",
                                          docID)
                 cmd.Parameters.AddWithValue("@AssessorNumber", indexLine)
                 'add update sql
-                cmd.CommandText = sql2
+                cmd.CommandText = sql
                 cmd.ExecuteNonQuery()
                 cmd.Dispose()
             End If
@@ -471,8 +471,8 @@ Partial Module modMain
 
     Public Sub ConvertLegalRemarks(ByVal conSrc As Object, ByVal sqlDestConnection As SqlClient.SqlConnection)
         Dim dt As New DataTable
-        Dim da As New SqlClient.SqlCommand
-        Dim dt_command As Object
+        Dim cmdDest As New SqlClient.SqlCommand
+        Dim sqlCount As Object
         Dim SelectCommand As Object
         Dim SelectAdapter As Object
         Dim strCountSQL As String
@@ -480,21 +480,21 @@ Partial Module modMain
         Dim strSQL As String
         Dim rowCount As Integer = 0
         SelectCommand = New OleDb.OleDbCommand
-        dt_command = New OleDb.OleDbCommand
+        sqlCount = New OleDb.OleDbCommand
         SelectAdapter = New OleDb.OleDbDataAdapter
 
         remarksTable = legalRemarksTable
         SelectCommand.Connection = conSrc
-        dt_command.Connection = conSrc
-        da.Connection = sqlDestConnection
+        sqlCount.Connection = conSrc
+        cmdDest.Connection = sqlDestConnection
 
         strSQL = "SELECT * FROM " & remarksTable & " ORDER BY DOC_NUMB"
         SelectCommand.CommandText = strSQL
 
         If ApplicationDeployment.IsNetworkDeployed Or Not frmMain.chkDataTable.Checked Then
             strCountSQL = "SELECT COUNT(*) FROM " & remarksTable
-            dt_command.CommandText = strCountSQL
-            rowCount = CInt(Val(dt_command.ExecuteScalar & ""))
+            sqlCount.CommandText = strCountSQL
+            rowCount = CInt(Val(sqlCount.ExecuteScalar & ""))
         Else
             SelectAdapter.SelectCommand = SelectCommand
             SelectAdapter.SelectCommand.CommandTimeout = 0
@@ -516,7 +516,7 @@ Partial Module modMain
 
         dataReader.Close()
         SelectCommand.Dispose()
-        da.Dispose()
+        cmdDest.Dispose()
     End Sub
 
     ''' <summary>

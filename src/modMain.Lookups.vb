@@ -39,7 +39,7 @@ Partial Module modMain
 
         ' Spaces become hyphens and the source ID is appended so codes stay distinct, e.g. code
         ' "WAR DEED" with ID 12 becomes "WAR-DEED-12".
-        instrumentCode = instrumentCode.Replace(" ", "-") + "-" + instrumentID.ToString()
+        instrumentCode = instrumentCode.Replace(" ", "-") + "-" + instrumentID
 
         validator.setInstrumentName(instrumentName, logs)
         status.UpdateStatus("Converting Instruments: " & instrumentName, False)
@@ -142,7 +142,7 @@ Partial Module modMain
 
         ' The code must be built exactly as in ProcessInstruments, or the WHERE clause matches no
         ' rows.
-        instrumentCode = instrumentCode.Replace(" ", "-") + "-" + instrumentID.ToString()
+        instrumentCode = instrumentCode.Replace(" ", "-") + "-" + instrumentID
 
         instrumentName = GlobalMethods.GetDataField(dataReader, instrumentNameField)
 
@@ -157,11 +157,9 @@ Partial Module modMain
 
         validator.setCode(instrumentCode, instrumentName, logs)
 
-        Dim sqlCommand As String = "update instruments set code = @newCode where code = @oldCode"
-
         Dim command As New SqlCommand With {
             .Connection = sqlDestConnection,
-            .CommandText = sqlCommand
+            .CommandText = "update instruments set code = @newCode where code = @oldCode"
         }
         ' Rows whose code equals the composed code are renamed to the bare source ID, e.g.
         ' "WAR-DEED-12" becomes "12".
@@ -225,15 +223,15 @@ Partial Module modMain
         Dim validator As New SubdivisionsValidator
         Dim code As String
         Dim name As String
-        Dim sub1 As Subdivision
+        Dim validatedSubdivision As Subdivision
 
         name = GlobalMethods.GetDataField(dr, subdivNameField)
         validator.setSubdivisionName(name, True, logs, log)
         status.UpdateStatus("Converting Subdivisions: " & name, False)
         code = GlobalMethods.GetDataField(dr, subdivCodeField)
         validator.setSubdivisionCode(code, True, logs, log)
-        sub1 = validator.Validate()
-        InsertSubdivision(sub1)
+        validatedSubdivision = validator.Validate()
+        InsertSubdivision(validatedSubdivision)
 
         If logs.Any Then
             ConversionLogProvider.StoreConversionLogs(logs)
@@ -323,7 +321,7 @@ Partial Module modMain
                     .ConversionSection = GlobalMethods.ConversionSections.Customers.ToString
                     }
         Dim validatedCustomer As Customer
-        Dim tmpCst As String = String.Empty
+        Dim rawCustomerName As String = String.Empty
 
         ' The logs argument is always replaced, so callers may pass Nothing and never see these
         ' entries.
@@ -336,12 +334,12 @@ Partial Module modMain
             Dim address2 As String
             Dim cityStateZip As String
             Dim cityStateZipArray As String()
-            Dim selectionName As String
+            Dim externalID As String
 
             customerName = GlobalMethods.GetDataField(dataReader, "DELIVER_TO")
             ' This keeps the raw name before cleaning so the exception message below can still
             ' identify the record.
-            tmpCst = customerName
+            rawCustomerName = customerName
             customerName = Cleaner.cleanText(customerName, logs, log)
             validator.setName(customerName)
             status.UpdateStatus("Converting customer " & customerName, False)
@@ -391,9 +389,9 @@ Partial Module modMain
             Else
                 validator.setCity(cityStateZip)
             End If
-            selectionName = GlobalMethods.GetDataField(dataReader, "CUST_NUMB")
-            selectionName = Cleaner.cleanText(selectionName, logs, log)
-            validator.setExternalID(selectionName)
+            externalID = GlobalMethods.GetDataField(dataReader, "CUST_NUMB")
+            externalID = Cleaner.cleanText(externalID, logs, log)
+            validator.setExternalID(externalID)
             validatedCustomer = validator.Validate()
 
             InsertCustomer(con, validatedCustomer)
@@ -406,7 +404,7 @@ Partial Module modMain
         Catch ex As Exception
             ' A failure is logged per record and does not stop the caller's loop, so later
             ' customers are still converted.
-            GlobalMethods.WriteConversionLog(0, String.Empty, String.Empty, String.Empty, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString(), String.Empty), "Exception occurred processing customer record for " & tmpCst, GlobalMethods.ConversionSections.Customers.ToString, GlobalMethods.EventType.Exception.ToString)
+            GlobalMethods.WriteConversionLog(0, String.Empty, String.Empty, String.Empty, ex.Message, If(ex.InnerException IsNot Nothing, ex.InnerException.ToString(), String.Empty), "Exception occurred processing customer record for " & rawCustomerName, GlobalMethods.ConversionSections.Customers.ToString, GlobalMethods.EventType.Exception.ToString)
         End Try
     End Sub
 

@@ -599,11 +599,9 @@ Partial Module modMain
         Dim cmdSource As Object
         Dim drSource As OleDbDataReader
         Dim da As Object
-        Dim sCmd As String = String.Empty
 
         cmdSource = New OleDbCommand
         da = New OleDbDataAdapter
-        sCmd = instrumentsTable
 
         cmdSource.Connection = conSrc
 
@@ -611,7 +609,7 @@ Partial Module modMain
         ' The table name comes in with its own square brackets, so a replacement value for
         ' instrumentsTable must bracket itself. The sort column is written out here and does not
         ' follow instrumentCodeField if that setting changes.
-        Dim sql = "SELECT * FROM " & sCmd & " ORDER BY DOC_NAME "
+        Dim sql = "SELECT * FROM " & instrumentsTable & " ORDER BY DOC_NAME "
         cmdSource.CommandText = sql
         da.SelectCommand = cmdSource
         ' Fill runs the query only to count rows. The same command runs again below for the
@@ -658,7 +656,7 @@ Partial Module modMain
     ''' </summary>
     Private Function _getTabDefaults(cmdDest As SqlCommand) As InstrumentTabDefaults
         Dim sql As String
-        Dim temp As String
+        Dim optionValue As String
         Dim showDefault As Boolean
         Dim tabDefaults As New InstrumentTabDefaults
 
@@ -668,11 +666,11 @@ Partial Module modMain
         ' ExecuteScalar returns Nothing when no Options row has this key, and DBNull when its
         ' OptionValue is NULL; Convert.ToString turns both into an empty string, which leaves the
         ' flag False.
-        temp = Convert.ToString(cmdDest.ExecuteScalar)
+        optionValue = Convert.ToString(cmdDest.ExecuteScalar)
         ' The match is case-insensitive and accepts only "yes" or "true"; any other text,
         ' including an empty value, gives False.
-        showDefault = String.Equals(temp, "yes", StringComparison.OrdinalIgnoreCase) OrElse _
-            temp.Equals("true", StringComparison.OrdinalIgnoreCase)
+        showDefault = String.Equals(optionValue, "yes", StringComparison.OrdinalIgnoreCase) OrElse _
+            optionValue.Equals("true", StringComparison.OrdinalIgnoreCase)
         tabDefaults.ShowMain = showDefault
 
         'fees tab
