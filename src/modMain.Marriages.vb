@@ -12,72 +12,66 @@ Imports System.Reflection
 Partial Module modMain
     Public Sub ConvertMarriageLicenses(conSrc As Object, sqlDestConnection As SqlConnection)
         Dim dtSource As New DataTable
-        Dim cmd1 As SqlCommand = New SqlCommand
-        Dim cmd1source As Object
+        Dim cmdDest As SqlCommand = New SqlCommand
+        Dim cmdSource As Object
 
-        Dim dataAdapter1 As Object
-        Dim sourceTable As String = String.Empty
+        Dim adapter As Object
 
-        Dim s As String
         Dim logEntries As New List(Of ConversionLog)
 
 
         ' The radio choice must match conSrc: OleDb when checked, ODBC otherwise. The same check
         ' picks the reader type below.
         If frmMain.radDb.Checked Then
-            cmd1source = New OleDbCommand
-            dataAdapter1 = New OleDbDataAdapter
+            cmdSource = New OleDbCommand
+            adapter = New OleDbDataAdapter
         Else
-            cmd1source = New OdbcCommand
-            dataAdapter1 = New OdbcDataAdapter
+            cmdSource = New OdbcCommand
+            adapter = New OdbcDataAdapter
         End If
 
-        sourceTable = instrumentsTable  'This can be instruments table , mass repsonse source table , tract pool table 
-
-        cmd1source.Connection = conSrc
+        cmdSource.Connection = conSrc
         marriageSourceConnection = conSrc
 
-        cmd1.Connection = sqlDestConnection
+        cmdDest.Connection = sqlDestConnection
 
-        s = "SELECT * FROM " & marriageLicensesTable
+        cmdSource.CommandText = "SELECT * FROM " & marriageLicensesTable
 
-        cmd1source.CommandText = s
-
-        dataAdapter1.SelectCommand = cmd1source
+        adapter.SelectCommand = cmdSource
         ' The table only gives the row total; the reader below reruns the query.
-        dataAdapter1.Fill(dtSource)
+        adapter.Fill(dtSource)
 
         Dim sourceCount As Integer = dtSource.Rows.Count
 
         Dim statusForm As Status = New Status(sourceCount)
 
         If frmMain.radDb.Checked Then
-            Dim dataReader1 As OleDbDataReader = cmd1source.executeReader
-            While dataReader1.Read And Not frmMain.CheckBoxCancel.Checked
+            Dim drSource As OleDbDataReader = cmdSource.executeReader
+            While drSource.Read And Not frmMain.CheckBoxCancel.Checked
 
                 statusForm.incrementCount()
 
                 ' The same logEntries list is passed for every row, so one list instance serves
                 ' the whole run.
-                ProcessMarriageLicense(dataReader1, sqlDestConnection, statusForm, logEntries)
+                ProcessMarriageLicense(drSource, sqlDestConnection, statusForm, logEntries)
             End While
 
-            dataReader1.Close()
+            drSource.Close()
         Else
 
-            Dim dataReader1 As OdbcDataReader = cmd1source.executeReader
-            While dataReader1.Read And Not frmMain.CheckBoxCancel.Checked
+            Dim drSource As OdbcDataReader = cmdSource.executeReader
+            While drSource.Read And Not frmMain.CheckBoxCancel.Checked
 
                 statusForm.incrementCount()
 
-                ProcessMarriageLicense(dataReader1, sqlDestConnection, statusForm, logEntries)
+                ProcessMarriageLicense(drSource, sqlDestConnection, statusForm, logEntries)
             End While
 
-            dataReader1.Close()
+            drSource.Close()
         End If
 
-        cmd1source.Dispose()
-        cmd1.Dispose()
+        cmdSource.Dispose()
+        cmdDest.Dispose()
     End Sub
 
 #Region "Person"
@@ -112,53 +106,50 @@ Partial Module modMain
             Dim witnesses As New List(Of Domain.MarriageWitness)
 
             Dim witness1 As Domain.MarriageWitness
-            Dim witnessX1 As New MarriageWitnessesValidator
-            witnessX1.setLicenseID(licenseId)
-            witnessX1.setWitnessType(MarriageWitnessesValidator.Type.Witness)
-            witnessX1.setFullName(GetDataField(dataReader, marriageWitness1NameField), logsList, logTemplate)
-            witnessX1.setStreet(GetDataField(dataReader, marriageWitness1AddressField), logsList, logTemplate)
-            witnessX1.setCity(GetDataField(dataReader, marriageWitness1CityField), logsList, logTemplate)
-            witnessX1.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness1StateField), logsList, logTemplate)
-            witnessX1.setZip(GetDataField(dataReader, marriageWitness1ZipField), logsList, logTemplate)
+            Dim witness1Validator As New MarriageWitnessesValidator
+            witness1Validator.setLicenseID(licenseId)
+            witness1Validator.setWitnessType(MarriageWitnessesValidator.Type.Witness)
+            witness1Validator.setFullName(GetDataField(dataReader, marriageWitness1NameField), logsList, logTemplate)
+            witness1Validator.setStreet(GetDataField(dataReader, marriageWitness1AddressField), logsList, logTemplate)
+            witness1Validator.setCity(GetDataField(dataReader, marriageWitness1CityField), logsList, logTemplate)
+            witness1Validator.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness1StateField), logsList, logTemplate)
+            witness1Validator.setZip(GetDataField(dataReader, marriageWitness1ZipField), logsList, logTemplate)
 
-            witness1 = New Domain.MarriageWitness
-            witness1 = witnessX1.Validate()
+            witness1 = witness1Validator.Validate()
             ' A witness that fails validation is left out, and the other two are still stored.
             If Not IsNothing(witness1) Then
                 witnesses.Add(witness1)
             End If
 
             Dim witness2 As Domain.MarriageWitness
-            Dim witnessX2 As New MarriageWitnessesValidator
-            witnessX2.setLicenseID(licenseId)
-            witnessX2.setWitnessType(MarriageWitnessesValidator.Type.Witness)
-            witnessX2.setFullName(GetDataField(dataReader, marriageWitness2NameField), logsList, logTemplate)
-            witnessX2.setStreet(GetDataField(dataReader, marriageWitness2AddressField), logsList, logTemplate)
-            witnessX2.setCity(GetDataField(dataReader, marriageWitness2CityField), logsList, logTemplate)
-            witnessX2.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness2StateField), logsList, logTemplate)
-            witnessX2.setZip(GetDataField(dataReader, marriageWitness2ZipField), logsList, logTemplate)
+            Dim witness2Validator As New MarriageWitnessesValidator
+            witness2Validator.setLicenseID(licenseId)
+            witness2Validator.setWitnessType(MarriageWitnessesValidator.Type.Witness)
+            witness2Validator.setFullName(GetDataField(dataReader, marriageWitness2NameField), logsList, logTemplate)
+            witness2Validator.setStreet(GetDataField(dataReader, marriageWitness2AddressField), logsList, logTemplate)
+            witness2Validator.setCity(GetDataField(dataReader, marriageWitness2CityField), logsList, logTemplate)
+            witness2Validator.setState(sqlDestConnection, GetDataField(dataReader, marriageWitness2StateField), logsList, logTemplate)
+            witness2Validator.setZip(GetDataField(dataReader, marriageWitness2ZipField), logsList, logTemplate)
 
-            witness2 = New Domain.MarriageWitness
-            witness2 = witnessX2.Validate()
+            witness2 = witness2Validator.Validate()
             If Not IsNothing(witness2) Then
                 witnesses.Add(witness2)
             End If
 
             Dim officiant As Domain.MarriageWitness
-            Dim officiantX As New MarriageWitnessesValidator
-            officiantX.setLicenseID(licenseId)
+            Dim officiantValidator As New MarriageWitnessesValidator
+            officiantValidator.setLicenseID(licenseId)
             ' The officiant goes through the same validator and table as the witnesses, marked by
             ' type, and is the only one given a title.
-            officiantX.setWitnessType(MarriageWitnessesValidator.Type.Officient)
-            officiantX.setFullName(GetDataField(dataReader, marriageOfficientNameField), logsList, logTemplate)
-            officiantX.setStreet(GetDataField(dataReader, marriageOfficientAddressField), logsList, logTemplate)
-            officiantX.setCity(GetDataField(dataReader, marriageOfficientCityField), logsList, logTemplate)
-            officiantX.setState(sqlDestConnection, GetDataField(dataReader, marriageOfficientStateField), logsList, logTemplate)
-            officiantX.setZip(GetDataField(dataReader, marriageOfficientZipField), logsList, logTemplate)
-            officiantX.setTitle(GetDataField(dataReader, marriageOfficientTitleField), logsList, logTemplate)
+            officiantValidator.setWitnessType(MarriageWitnessesValidator.Type.Officient)
+            officiantValidator.setFullName(GetDataField(dataReader, marriageOfficientNameField), logsList, logTemplate)
+            officiantValidator.setStreet(GetDataField(dataReader, marriageOfficientAddressField), logsList, logTemplate)
+            officiantValidator.setCity(GetDataField(dataReader, marriageOfficientCityField), logsList, logTemplate)
+            officiantValidator.setState(sqlDestConnection, GetDataField(dataReader, marriageOfficientStateField), logsList, logTemplate)
+            officiantValidator.setZip(GetDataField(dataReader, marriageOfficientZipField), logsList, logTemplate)
+            officiantValidator.setTitle(GetDataField(dataReader, marriageOfficientTitleField), logsList, logTemplate)
 
-            officiant = New Domain.MarriageWitness
-            officiant = officiantX.Validate()
+            officiant = officiantValidator.Validate()
             If Not IsNothing(officiant) Then
                 witnesses.Add(officiant)
             End If
@@ -232,16 +223,16 @@ Partial Module modMain
             Dim odbcDR As OdbcDataReader
             Dim odbcDA As New OdbcDataAdapter
 
-            Dim bTemplate As New ConversionLog With {.ConversionSection = ConversionSections.Marriage.ToString}
+            Dim logTemplate As New ConversionLog With {.ConversionSection = ConversionSections.Marriage.ToString}
 
-            Dim cResult As String
+            Dim licenseNumber As String
             ' The license number is read through the integer reader and is then cleaned as text
             ' before it is bound to the query.
-            cResult = GetDataFieldAsInteger(dataReader, marriageLicenseNumberField, logs, bTemplate)
-            cResult = Cleaner.cleanText(cResult, logs, bTemplate)
+            licenseNumber = GetDataFieldAsInteger(dataReader, marriageLicenseNumberField, logs, logTemplate)
+            licenseNumber = Cleaner.cleanText(licenseNumber, logs, logTemplate)
 
             'Pass the license number looked up above as a parameter
-            odbcCommand.Parameters.AddWithValue("licenseNumber", cResult)
+            odbcCommand.Parameters.AddWithValue("licenseNumber", licenseNumber)
 
             'Build the SQL statement to look up the bride records for the license number looked up above
             sSQL = "SELECT * FROM " & marriageBrideTable & " WHERE " & marriageLicenseNumberField & " = ?"
@@ -252,22 +243,22 @@ Partial Module modMain
             'Give the Odbc Data Adapter the select command
             odbcDA.SelectCommand = odbcCommand
             ' This fill exists only to count the rows, so each party can be reported as row N of
-            ' te. The same query then runs again through the reader.
+            ' rowTotal. The same query then runs again through the reader.
             odbcDA.Fill(dtTable)
 
             'Execute the Odbc Reader and get all matching records
-            Dim te As Integer
-            te = dtTable.Rows.Count
+            Dim rowTotal As Integer
+            rowTotal = dtTable.Rows.Count
             Dim currentRow As Integer = 0
             odbcDR = odbcCommand.ExecuteReader()
 
-            Dim partyCount As Integer
+            Dim partyId As Integer
             While odbcDR.Read()
                 currentRow += 1
-                partyCount = ProcessMarriageParties(odbcDR, sqlDestConnection, currentRow, te, logs, licenseId, MarriagePartiesValidator.Type.Bride)
+                partyId = ProcessMarriageParties(odbcDR, sqlDestConnection, currentRow, rowTotal, logs, licenseId, MarriagePartiesValidator.Type.Bride)
                 ' The parents call receives the value returned for the party that was just
                 ' processed, so it must run after that party.
-                ProcessMarriagePartiesParents(odbcDR, sqlDestConnection, currentRow, te, logs, partyCount)
+                ProcessMarriagePartiesParents(odbcDR, sqlDestConnection, currentRow, rowTotal, logs, partyId)
             End While
             ' The reader is closed before the command is executed again for the grooms.
             odbcDR.Close()
@@ -280,20 +271,20 @@ Partial Module modMain
 
             'Give the Odbc Data Adapter the select command
             odbcDA.SelectCommand = odbcCommand
-            ' The table is cleared so that te counts only groom rows and does not include the
+            ' The table is cleared so that rowTotal counts only groom rows and does not include the
             ' brides counted before.
             dtTable.Clear()
             odbcDA.Fill(dtTable)
 
             'Execute the Odbc Reader and get all matching records
-            te = dtTable.Rows.Count
+            rowTotal = dtTable.Rows.Count
             currentRow = 0
             odbcDR = odbcCommand.ExecuteReader()
 
             While odbcDR.Read()
                 currentRow += 1
-                partyCount = ProcessMarriageParties(odbcDR, sqlDestConnection, currentRow, te, logs, licenseId, MarriagePartiesValidator.Type.Groom)
-                ProcessMarriagePartiesParents(odbcDR, sqlDestConnection, currentRow, te, logs, partyCount)
+                partyId = ProcessMarriageParties(odbcDR, sqlDestConnection, currentRow, rowTotal, logs, licenseId, MarriagePartiesValidator.Type.Groom)
+                ProcessMarriagePartiesParents(odbcDR, sqlDestConnection, currentRow, rowTotal, logs, partyId)
             End While
             odbcDR.Close()
             odbcCommand.Dispose()

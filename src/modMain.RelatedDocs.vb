@@ -22,28 +22,25 @@ Partial Module modMain
     ''' </summary>
     Public Sub ConvertRelatedDocs(conSrc As Object, sqlDestConnection As SqlConnection)
         Dim dtSource As New DataTable
-        Dim cmd1 As SqlCommand = New SqlCommand
+        Dim cmdDest As SqlCommand = New SqlCommand
         Dim cmdCount As Object
-        Dim cmd1source As Object
-        Dim dataAdapter1 As Object
+        Dim cmdSource As Object
+        Dim adapter As Object
         Dim sourceTable As String = String.Empty
 
-        cmd1source = New OleDbCommand
+        cmdSource = New OleDbCommand
 
         cmdCount = New OleDbCommand
-        dataAdapter1 = New OleDbDataAdapter
+        adapter = New OleDbDataAdapter
         Dim sourceCount As Integer = 0
-        Dim s As String
 
         sourceTable = relatedDocsTable
-        cmd1source.Connection = conSrc
+        cmdSource.Connection = conSrc
         cmdCount.Connection = conSrc
 
-        cmd1.Connection = sqlDestConnection
+        cmdDest.Connection = sqlDestConnection
 
-        s = "SELECT DISTINCT * FROM " & sourceTable
-
-        cmd1source.CommandText = s
+        cmdSource.CommandText = "SELECT DISTINCT * FROM " & sourceTable
 
 
         ' On this branch the total comes from COUNT(*), which also counts duplicate rows that the
@@ -57,44 +54,42 @@ Partial Module modMain
             ' returns 0.
             sourceCount = Val(cmdCount.ExecuteScalar & "")
         Else
-            dataAdapter1.SelectCommand = cmd1source
+            adapter.SelectCommand = cmdSource
             ' A timeout of 0 lets the query wait without limit. The reader below uses the same
             ' command object, so it inherits this.
-            dataAdapter1.SelectCommand.CommandTimeout = 0
+            adapter.SelectCommand.CommandTimeout = 0
             ' The filled table only supplies the count; the rows are read again through the reader
             ' below, so the query runs twice.
-            dataAdapter1.Fill(dtSource)
+            adapter.Fill(dtSource)
 
             sourceCount = dtSource.Rows.Count
         End If
 
         Dim statusForm As Status = New Status(sourceCount)
 
-        Dim dataReader1 As OleDbDataReader = cmd1source.executeReader
+        Dim drSource As OleDbDataReader = cmdSource.executeReader
 
         ' And does not short-circuit, so Read still runs once Cancel is checked. Cancel ends only
         ' this pass; the second pass still runs its queries but processes no rows while the box
         ' stays checked.
-        While dataReader1.Read And Not frmMain.CheckBoxCancel.Checked
+        While drSource.Read And Not frmMain.CheckBoxCancel.Checked
 
             statusForm.incrementCount()
 
-            ProcessRelatedDocs(dataReader1, sqlDestConnection, statusForm)
+            ProcessRelatedDocs(drSource, sqlDestConnection, statusForm)
         End While
 
-        dataReader1.Close()
+        drSource.Close()
 
         ' Second pass: the reference direction is reversed and handled by ProcessRelatedFromDocs,
         ' which swaps the two field names.
         sourceTable = relatedDocsTable2
-        cmd1source.Connection = conSrc
+        cmdSource.Connection = conSrc
         cmdCount.Connection = conSrc
 
-        cmd1.Connection = sqlDestConnection
+        cmdDest.Connection = sqlDestConnection
 
-        s = "SELECT DISTINCT * FROM " & sourceTable
-
-        cmd1source.CommandText = s
+        cmdSource.CommandText = "SELECT DISTINCT * FROM " & sourceTable
 
 
         If (ApplicationDeployment.IsNetworkDeployed) Or (Not frmMain.chkDataTable.Checked) Then
@@ -104,28 +99,28 @@ Partial Module modMain
 
             sourceCount = Val(cmdCount.ExecuteScalar & "")
         Else
-            dataAdapter1.SelectCommand = cmd1source
-            dataAdapter1.SelectCommand.CommandTimeout = 0
+            adapter.SelectCommand = cmdSource
+            adapter.SelectCommand.CommandTimeout = 0
             dtSource.Clear()
-            dataAdapter1.Fill(dtSource)
+            adapter.Fill(dtSource)
 
             sourceCount = dtSource.Rows.Count
         End If
 
         statusForm = New Status(sourceCount)
 
-        dataReader1 = cmd1source.executeReader
+        drSource = cmdSource.executeReader
 
-        While dataReader1.Read And Not frmMain.CheckBoxCancel.Checked
+        While drSource.Read And Not frmMain.CheckBoxCancel.Checked
 
             statusForm.incrementCount()
 
-            ProcessRelatedFromDocs(dataReader1, sqlDestConnection, statusForm)
+            ProcessRelatedFromDocs(drSource, sqlDestConnection, statusForm)
         End While
 
-        dataReader1.Close()
-        cmd1.Dispose()
-        cmd1source.Dispose()
+        drSource.Close()
+        cmdDest.Dispose()
+        cmdSource.Dispose()
 
     End Sub
 
@@ -142,7 +137,7 @@ Partial Module modMain
         Dim defaultLog As New ConversionLog With {.DocNumber = "Unknown", .ConversionSection = ConversionSections.Related.ToString}
         Dim relDocID As Integer = 0
 
-        Dim validate As New RelatedDocsValidator
+        Dim validator As New RelatedDocsValidator
 
         Dim gatherValues As Boolean = False
 
@@ -162,7 +157,7 @@ Partial Module modMain
                 ' Validator log entries are built from defaultLog, so from here on it carries the
                 ' real number instead of "Unknown".
                 defaultLog.DocNumber = docNumber
-                validate.setDocID(docId)
+                validator.setDocID(docId)
 
                 Dim relatedData As String = GetDataField(dataReader, relatedDataField)
 
@@ -171,7 +166,6 @@ Partial Module modMain
 
                     Dim str As String = relatedData
                     Dim relDocNumber As String = ""
-                    Dim relbook As String = ""
                     Dim volume As String = ""
                     Dim pgnum As String = ""
 
@@ -235,20 +229,19 @@ Partial Module modMain
                             ' Only one trailing comma is removed.
                             relDocNumber = relDocNumber.Substring(0, relDocNumber.Length - 1)
                         End If
-                        validate.setRelatedDocNumber(relDocNumber, True, logEntries, defaultLog) 'looking for instrument#
+                        validator.setRelatedDocNumber(relDocNumber, True, logEntries, defaultLog) 'looking for instrument#
                         gatherValues = True
                     End If
 
                     'if either volume or page has a value, always store to record, even empty when the other has a value
                     If Not String.IsNullOrWhiteSpace(volume) Or Not String.IsNullOrWhiteSpace(pgnum) Then
-                        validate.setRelatedBook(volume, logEntries, defaultLog) 'looking for volume
-                        validate.setRelatedPage(pgnum, logEntries, defaultLog) 'looking for page
+                        validator.setRelatedBook(volume, logEntries, defaultLog) 'looking for volume
+                        validator.setRelatedPage(pgnum, logEntries, defaultLog) 'looking for page
                         gatherValues = True
                     End If
 
                     If gatherValues Then
-                        Dim doc As New RelatedDocument
-                        doc = validate.Validate 'this validates and if valid, attaches errors to package/conversionitems for reporting
+                        Dim doc As RelatedDocument = validator.Validate 'this validates and if valid, attaches errors to package/conversionitems for reporting
 
                         relDocID = GetKeyId(sqlDestconnection, doc.RelatedDocNumber)
 
@@ -308,7 +301,7 @@ Partial Module modMain
         Dim defaultLog As New ConversionLog With {.DocNumber = "Unknown", .ConversionSection = ConversionSections.Related.ToString}
         Dim relDocID As Integer = 0
 
-        Dim validate As New RelatedDocsValidator
+        Dim validator As New RelatedDocsValidator
 
         Dim gatherValues As Boolean = False
 
@@ -327,7 +320,7 @@ Partial Module modMain
             If docId > 0 Then
 
                 defaultLog.DocNumber = docNumber
-                validate.setDocID(docId)
+                validator.setDocID(docId)
 
                 Dim relatedData As String = GetDataField(dataReader, relatedDocKeyField)
 
@@ -336,7 +329,6 @@ Partial Module modMain
 
                     Dim str As String = relatedData
                     Dim relDocNumber As String = ""
-                    Dim relbook As String = ""
                     Dim volume As String = ""
                     Dim pgnum As String = ""
 
@@ -384,20 +376,19 @@ Partial Module modMain
                         If relDocNumber.EndsWith(",") Then
                             relDocNumber = relDocNumber.Substring(0, relDocNumber.Length - 1)
                         End If
-                        validate.setRelatedDocNumber(relDocNumber, True, logEntries, defaultLog) 'looking for instrument#
+                        validator.setRelatedDocNumber(relDocNumber, True, logEntries, defaultLog) 'looking for instrument#
                         gatherValues = True
                     End If
 
                     'if either volume or page has a value, always store to record, even empty when the other has a value
                     If Not String.IsNullOrWhiteSpace(volume) Or Not String.IsNullOrWhiteSpace(pgnum) Then
-                        validate.setRelatedBook(volume, logEntries, defaultLog) 'looking for volume
-                        validate.setRelatedPage(pgnum, logEntries, defaultLog) 'looking for page
+                        validator.setRelatedBook(volume, logEntries, defaultLog) 'looking for volume
+                        validator.setRelatedPage(pgnum, logEntries, defaultLog) 'looking for page
                         gatherValues = True
                     End If
 
                     If gatherValues Then
-                        Dim doc As New RelatedDocument
-                        doc = validate.Validate 'this validates and if valid, attaches errors to package/conversionitems for reporting
+                        Dim doc As RelatedDocument = validator.Validate 'this validates and if valid, attaches errors to package/conversionitems for reporting
 
                         relDocID = GetKeyId(sqlDestconnection, doc.RelatedDocNumber)
 
