@@ -57,15 +57,15 @@ Public Class DocumentsValidator
     Private sInstName As String = String.Empty
     Private sInstCode As String = String.Empty
     Private iInst As Integer = 0
-    Private _sReturnToSelectionName As String = String.Empty
+    Private sReturnToSelectionName As String = String.Empty
     Private sSource As String = String.Empty
     Private sReturnMethod As String = String.Empty
 
     Public Sub setDocNumber(ByVal DocNum As String)
-        Dim len As Integer = 20
+        Dim maxLength As Integer = 20
         ' Doc numbers must be 1 to 20 characters. Anything else throws instead of being logged,
         ' which stops the caller. A Nothing argument fails on Length before the range check.
-        If DocNum.Length < 1 Or DocNum.Length > len Then Throw New ArgumentOutOfRangeException("DocNumber", "Docnumber must be between 1 and " & len & " characters")
+        If DocNum.Length < 1 Or DocNum.Length > maxLength Then Throw New ArgumentOutOfRangeException("DocNumber", "Docnumber must be between 1 and " & maxLength & " characters")
         sDocNumber = DocNum
     End Sub
 
@@ -127,7 +127,7 @@ Public Class DocumentsValidator
     End Sub
 
     Public Sub setReturnToSelectionName(ByVal ReturnToSelectionName As String, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
-       _sReturnToSelectionName = CheckStringForLengthError(ReturnToSelectionName, "ReturnToSelectionName", 50, logs, logTemplate)
+        sReturnToSelectionName = CheckStringForLengthError(ReturnToSelectionName, "ReturnToSelectionName", 50, logs, logTemplate)
     End Sub
 
     Public Sub setReturnAdd1(ByVal returnAdd1 As String, ByRef logs As List(Of ConversionLog), logTemplate As ConversionLog)
@@ -437,7 +437,7 @@ Public Class DocumentsValidator
                      .ExpirationDate = dtExpirationDate,
                      .MortgageAmount = dMortgageAmount,
                      .eRecorded = bERecorded,
-                     .ReturnToSelectionName = _sReturnToSelectionName,
+                     .ReturnToSelectionName = sReturnToSelectionName,
                      .Source = sSource,
                      .ReturnMethod = sReturnMethod}
         End If
@@ -445,12 +445,12 @@ Public Class DocumentsValidator
     End Function
 
     ''' <summary>
-    ''' d is the ID of the document this instrument belongs to. The instrument ID may be 0 when the
+    ''' documentId is the ID of the document this instrument belongs to. The instrument ID may be 0 when the
     ''' lookup failed, and no check is made here.
     ''' </summary>
-    Public Function ValidateDocInstrument(ByVal d As Integer) As DocumentInstrument
+    Public Function ValidateDocInstrument(ByVal documentId As Integer) As DocumentInstrument
         Dim di As New DocumentInstrument
-        di.DocumentId = d
+        di.DocumentId = documentId
         di.InstrumentId = iInst
         di.Book = sBook
         di.Page = sPage

@@ -49,8 +49,7 @@ Partial Public Class frmMain
         Dim sqlCon As New SqlClient.SqlConnection
         Dim destServer As String = txtDestSql.Text
         Dim destDB As String = txtDestDatabase.Text
-        Dim sqlComm As New SqlClient.SqlCommand
-        Dim logFile As String = txtLogFolder.Text
+        Dim logFolder As String = txtLogFolder.Text
 
         sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
         ' Open runs before the wait cursor is set, so a connection failure leaves the cursor
@@ -60,7 +59,7 @@ Partial Public Class frmMain
         Me.Cursor = Cursors.WaitCursor
         Try
 
-            GlobalMethods.DoDocCountsReport(sqlCon, logFile)
+            GlobalMethods.DoDocCountsReport(sqlCon, logFolder)
 
         Finally
             Me.Cursor = Cursors.Default
@@ -75,8 +74,7 @@ Partial Public Class frmMain
         Dim sqlCon As New SqlClient.SqlConnection
         Dim destServer As String = txtDestSql.Text
         Dim destDB As String = txtDestDatabase.Text
-        Dim sqlComm As New SqlClient.SqlCommand
-        Dim logFile As String = txtLogFolder.Text
+        Dim logFolder As String = txtLogFolder.Text
 
         sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
         sqlCon.Open()
@@ -84,7 +82,7 @@ Partial Public Class frmMain
         Me.Cursor = Cursors.WaitCursor
         Try
 
-            GlobalMethods.DoMarriageLicenseBalanceReport(sqlCon, logFile)
+            GlobalMethods.DoMarriageLicenseBalanceReport(sqlCon, logFolder)
 
         Finally
             Me.Cursor = Cursors.Default
@@ -98,8 +96,7 @@ Partial Public Class frmMain
         Dim sqlCon As New SqlClient.SqlConnection
         Dim destServer As String = txtDestSql.Text
         Dim destDB As String = txtDestDatabase.Text
-        Dim sqlComm As New SqlClient.SqlCommand
-        Dim logFile As String = txtLogFolder.Text
+        Dim logFolder As String = txtLogFolder.Text
 
         sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
         sqlCon.Open()
@@ -107,7 +104,7 @@ Partial Public Class frmMain
         Me.Cursor = Cursors.WaitCursor
         Try
 
-            GlobalMethods.DoTitlesBalancingReport(sqlCon, logFile)
+            GlobalMethods.DoTitlesBalancingReport(sqlCon, logFolder)
 
         Finally
             Me.Cursor = Cursors.Default
@@ -121,8 +118,7 @@ Partial Public Class frmMain
         Dim sqlCon As New SqlClient.SqlConnection
         Dim destServer As String = txtDestSql.Text
         Dim destDB As String = txtDestDatabase.Text
-        Dim sqlComm As New SqlClient.SqlCommand
-        Dim logFile As String = txtLogFolder.Text
+        Dim logFolder As String = txtLogFolder.Text
 
         sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
         sqlCon.Open()
@@ -131,8 +127,8 @@ Partial Public Class frmMain
         Try
 
 
-            Dim S As New Status(0)
-            GlobalMethods.DoConversionReport(sqlCon, logFile, S)
+            Dim status As New Status(0)
+            GlobalMethods.DoConversionReport(sqlCon, logFolder, status)
 
         Finally
             Me.Cursor = Cursors.Default
@@ -147,7 +143,6 @@ Partial Public Class frmMain
         Dim sqlCon As New SqlClient.SqlConnection
         Dim destServer As String = txtDestSql.Text
         Dim destDB As String = txtDestDatabase.Text
-        Dim sqlComm As New SqlClient.SqlCommand
 
         sqlCon.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
         sqlCon.Open()
@@ -158,9 +153,9 @@ Partial Public Class frmMain
 
         Me.Cursor = Cursors.WaitCursor
         Try
-            Dim S As New Status(0)
+            Dim status As New Status(0)
 
-            GlobalMethods.FindDocumentsWithoutImages(sqlCon, S)
+            GlobalMethods.FindDocumentsWithoutImages(sqlCon, status)
 
         Finally
             Me.Cursor = Cursors.Default
@@ -203,8 +198,8 @@ Partial Public Class frmMain
     Private Sub ViewConversionLogToolStripMenuItem_Click(sender As Object, e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem.Click
         ' This entry gives the log form only the server and database names. The other view-log
         ' entry also hands it GlobalMethods.SharedConnection.
-        Using L As New Conversions.frmLog With {.ServerName = txtDestSql.Text, .DatabaseName = txtDestDatabase.Text}
-            L.ShowDialog()
+        Using logForm As New Conversions.frmLog With {.ServerName = txtDestSql.Text, .DatabaseName = txtDestDatabase.Text}
+            logForm.ShowDialog()
         End Using
     End Sub
 
@@ -221,12 +216,12 @@ Partial Public Class frmMain
     End Sub
 
     Private Sub ViewConversionLogToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles ViewConversionLogToolStripMenuItem1.Click
-        Dim l As New Conversions.frmLog
-        l.ServerName = txtDestSql.Text
-        l.DatabaseName = txtDestDatabase.Text
-        l.con = GlobalMethods.SharedConnection
-        l.ShowDialog()
-        l.Dispose()
+        Dim logForm As New Conversions.frmLog
+        logForm.ServerName = txtDestSql.Text
+        logForm.DatabaseName = txtDestDatabase.Text
+        logForm.con = GlobalMethods.SharedConnection
+        logForm.ShowDialog()
+        logForm.Dispose()
     End Sub
 
     Private Sub CheckSourceToolStripMenuItem1_Click(sender As Object, e As System.EventArgs) Handles CheckSourceToolStripMenuItem1.Click
@@ -238,14 +233,14 @@ Partial Public Class frmMain
     End Sub
 
     ''' <summary>
-    ''' Serves both the source and destination checks despite the parameter names. Any exception
+    ''' Serves both the source and destination checks. Any exception
     ''' from Open is reported as "not found", and its details are not shown.
     ''' </summary>
-    Private Sub CheckConnection(destServer As String, destDB As String)
+    Private Sub CheckConnection(serverName As String, databaseName As String)
 
         Dim bErr As Boolean
         Dim con As New SqlConnection
-        con.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", destDB), "[server]", destServer)
+        con.ConnectionString = Replace(Replace("Data Source=[server];Initial Catalog=[database];Integrated Security=SSPI;", "[database]", databaseName), "[server]", serverName)
 
         Try
             con.Open()
@@ -255,7 +250,7 @@ Partial Public Class frmMain
         End Try
 
         If bErr Then
-            MessageBox.Show(String.Format("Could not connect to database {0}\{1}", destServer, destDB), "Database or server not found", _
+            MessageBox.Show(String.Format("Could not connect to database {0}\{1}", serverName, databaseName), "Database or server not found", _
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
         Else
             MessageBox.Show("Successfully connected to database", "Connection successful", _

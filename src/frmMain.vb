@@ -223,7 +223,6 @@ Partial Public Class frmMain
         ' CeremonyPerformedBy column with marriagePerformedByField.
         marriageOfficientNameField = "CeremonyPerformedBy"
         marriageOfficientFirstNameField = ""
-        marriageOfficientFirstNameField = ""
         marriageOfficientLastNameField = ""
         marriageOfficientTitleField = "PerformedByTitle"
         marriageOfficientAddressField = "PerformedByAddress"

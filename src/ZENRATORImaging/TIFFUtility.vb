@@ -141,10 +141,8 @@ Public Class TIFFUtility
     Public Sub ProcessMultipageFilesInAdvance(ByVal dr As Odbc.OdbcDataReader, ByVal con As SqlConnection, _
        ByVal imageFolder As String, ByVal Dept As String, iDept As Integer, status As Status)
 
-        Dim newFileName As String = String.Empty
         Dim origFileName As String = String.Empty
         Dim docId As Integer = 0
-        Dim iter As Integer = 0
         Dim lastPage As Integer = 0
         Dim currentRecord As String = String.Empty
 
